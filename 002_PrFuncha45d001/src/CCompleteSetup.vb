@@ -197,10 +197,10 @@ Public Class CCompleteSetup
 
             ' A failure to load an icon is swallowed, and the icons after the failing one keep
             ' their previous images.
-            PictureBox1.Image = Image.FromFile(CStr(AppPath & f1).Replace("\", "\\"))
-            PictureBox2.Image = Image.FromFile(CStr(AppPath & f2).Replace("\", "\\"))
-            PictureBox3.Image = Image.FromFile(CStr(AppPath & f3).Replace("\", "\\"))
-            PictureBox4.Image = Image.FromFile(CStr(AppPath & f4).Replace("\", "\\"))
+            PictureBox1.Image = Image.FromFile(CStr(AppPath & f1).Replace("\", "/"))
+            PictureBox2.Image = Image.FromFile(CStr(AppPath & f2).Replace("\", "/"))
+            PictureBox3.Image = Image.FromFile(CStr(AppPath & f3).Replace("\", "/"))
+            PictureBox4.Image = Image.FromFile(CStr(AppPath & f4).Replace("\", "/"))
 
         Catch ex As Exception
 

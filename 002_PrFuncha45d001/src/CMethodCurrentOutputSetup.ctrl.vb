@@ -218,7 +218,7 @@ Partial Friend Class CMethodCurrentOutputSetup_2
         Dim ImageDir As String
         Try
             ImageDir = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
-            PictureBox1.Image = Image.FromFile((ImageDir & a_FileName).Replace("\", "\\"))
+            PictureBox1.Image = Image.FromFile((ImageDir & a_FileName).Replace("\", "/"))
             PictureBox1.Visible = True
         Catch ex As System.Exception
             PictureBox1.Visible = False

@@ -209,7 +209,7 @@ Partial Friend Class CMethodCurrentOutputSetup
             Dim l_ImagesPath As String = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
 
             ' Any failure, including an empty ImageFile, hides the picture instead of throwing.
-            Me.PictureBox1.Image = System.Drawing.Image.FromFile((l_ImagesPath & a_FileName).Replace("\", "\\"))
+            Me.PictureBox1.Image = System.Drawing.Image.FromFile((l_ImagesPath & a_FileName).Replace("\", "/"))
             PictureBox1.Visible = True
         Catch l_Excp As Exception
             PictureBox1.Visible = False

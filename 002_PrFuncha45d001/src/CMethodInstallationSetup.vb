@@ -245,7 +245,7 @@ Partial Friend Class CMethodInstallationSetup
         Try
             Dim ImageDir As String
             ImageDir = AppEnvironment.AppPath & "\Resources\PrivateImages\"
-            PictureBox1.Image = Image.FromFile(String.Concat(ImageDir, a_FileName).Replace("\", "\\"))
+            PictureBox1.Image = Image.FromFile(String.Concat(ImageDir, a_FileName).Replace("\", "/"))
             PictureBox1.Visible = True
         Catch ex As Exception
             PictureBox1.Visible = False

@@ -37,8 +37,8 @@ Class CShowPrmBitMap
 
         If (FileName <> "") Then
             FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
-            ' Every backslash is doubled, e.g. "C:\App" becomes "C:\\App".
-            FileName = FileName.Replace("\", "\\")
+            ' Every backslash becomes "/", which GDI+ accepts on Windows and under Mono alike.
+            FileName = FileName.Replace("\", "/")
 
             With PictureBox1
                 Try

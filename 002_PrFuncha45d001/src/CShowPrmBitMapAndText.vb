@@ -54,7 +54,7 @@ Class CShowPrmBitMapAndText
                 .Visible = False
                 If (FileName <> "") Then
                     FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
-                    FileName = FileName.Replace("\", "\\")
+                    FileName = FileName.Replace("\", "/")
 
                     .Image = Bitmap.FromFile(FileName)
                     .Visible = True

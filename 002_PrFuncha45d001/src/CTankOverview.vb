@@ -235,7 +235,7 @@ Public Class CTankOverview
     Dim Path As String = String.Concat(m_TrendContainer.GetApplicationPath(), _
                                    "\Resources\PrivateImages\", _
                                    "Tank\tank_radar2.bmp")
-    Path = Path.Replace("\", "\\")
+    Path = Path.Replace("\", "/")
     Me.TankDiagram1.ImagePath = Path
     ' SetTrendContainer must run before any other UpdateControl call, because UpdateControl uses
     ' m_TrendContainer without checking for Nothing.

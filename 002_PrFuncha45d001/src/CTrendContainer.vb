@@ -672,7 +672,7 @@ Public Class CTrendContainer
         Dim NameOfNewControl As String = MnuItem.Text
 
         ' Create a new icon
-        Dim NewIcon As New Icon(m_env.AppPath & "Resources\Axis.ico")
+        Dim NewIcon As New Icon(m_env.AppPath & "\Resources\Axis.ico")
 
         ' Get the control type from the collection
         Dim CurrentControlType As Type
