@@ -23,7 +23,7 @@ Partial Public Class CDiagnostic
 #End Region
 
 #Region "Constructors/Destructor"
-    Overloads Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
+    Sub New(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment)
         MyBase.New(a_args, a_env)
 
         Call InitializeComponent()

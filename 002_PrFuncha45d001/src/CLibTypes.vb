@@ -121,6 +121,12 @@ Friend Class CLibTypes
         Ullage
         Reflection
     End Enum
+    Friend Enum eCurrentOutputFunctionValue
+        Disabled = 1
+        LevelLinear = 2
+        HartEmul = 3
+        FlowLinear = 4
+    End Enum
 
     ''' <summary>
     ''' Values step by 2 from 1 to 29, then by 1 up to 33. An even value below 29 has no named

@@ -32,18 +32,18 @@ Public Class CLvlDistTrend
 
 #Region " Set Functions "
 
-    Public ReadOnly Property Caption() As String Implements JALDETO.GUI.IDeviceTrendControl.Caption
+    Public ReadOnly Property Caption() As String Implements IDeviceTrendControl.Caption
         Get
             Return m_Caption
         End Get
     End Property
 
-    Public Sub Close() Implements JALDETO.GUI.IDeviceTrendControl.Close
+    Public Sub Close() Implements IDeviceTrendControl.Close
         ' Disposing the parent also disposes this control. Parent must be set.
         Me.Parent.Dispose()
     End Sub
 
-    Public ReadOnly Property ConfigControl() As System.Windows.Forms.UserControl Implements JALDETO.GUI.IDeviceTrendControl.ConfigControl
+    Public ReadOnly Property ConfigControl() As System.Windows.Forms.UserControl Implements IDeviceTrendControl.ConfigControl
         Get
             If m_ConfigControl Is Nothing Then
                 ' Created on first access and shares m_Trends, so colour edits are made on the
@@ -55,13 +55,13 @@ Public Class CLvlDistTrend
         End Get
     End Property
 
-    Public ReadOnly Property ControlName() As String Implements JALDETO.GUI.IDeviceTrendControl.ControlName
+    Public ReadOnly Property ControlName() As String Implements IDeviceTrendControl.ControlName
         Get
             Return MY_NAME
         End Get
     End Property
 
-    Public ReadOnly Property MenuEntry() As String Implements JALDETO.GUI.IDeviceTrendControl.MenuEntry
+    Public ReadOnly Property MenuEntry() As String Implements IDeviceTrendControl.MenuEntry
         Get
             Return m_MenuEntry
         End Get

@@ -895,16 +895,16 @@ Partial Friend Class CMethodConversionSetup
 
             ' Every parameter of every step is hidden first; the case below shows only what the
             ' current step needs.
-            For i = 0 To Me.m_ActualStateInfo(STATE_UNIT_SELECTION).Prm().Length - 1
+            For i = 0 To Me.m_ActualStateInfo(STATE_UNIT_SELECTION).Prm.Length - 1
                 Me.m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(i).Visible = False
             Next
-            For i = 0 To Me.m_ActualStateInfo(STATE_CONVERSION_TABLE).Prm().Length - 1
+            For i = 0 To Me.m_ActualStateInfo(STATE_CONVERSION_TABLE).Prm.Length - 1
                 Me.m_ActualStateInfo(STATE_CONVERSION_TABLE).Prm(i).Visible = False
             Next
-            For i = 0 To Me.m_ActualStateInfo(STATE_FLOW_FUNCTION).Prm().Length - 1
+            For i = 0 To Me.m_ActualStateInfo(STATE_FLOW_FUNCTION).Prm.Length - 1
                 Me.m_ActualStateInfo(STATE_FLOW_FUNCTION).Prm(i).Visible = False
             Next
-            For i = 0 To Me.m_ActualStateInfo(STATE_VOLUME_FUNCTION).Prm().Length - 1
+            For i = 0 To Me.m_ActualStateInfo(STATE_VOLUME_FUNCTION).Prm.Length - 1
                 Me.m_ActualStateInfo(STATE_VOLUME_FUNCTION).Prm(i).Visible = False
             Next
         Catch ex As Exception

@@ -549,7 +549,7 @@ Partial Friend Class CMethodEmptySpectrumSetup_2
                 ' Sub-state 1 means a poll of arguments 10 and 11 has returned.
                 If m_ActualSubState = 0 Then
                 Else
-                    Me.HBT_1.ProgBar.SetValue(CDouble(Me.FunctionArguments(11).IntValue), CDouble(200), 0)
+                    Me.HBT_1.ProgBar.SetValue(CDbl(Me.FunctionArguments(11).IntValue), CDbl(200), 0)
 
                     ' An argument 10 value of -1 keeps polling arguments 10 and 11. Any other
                     ' value ends the cyclic update and enables Next.

@@ -247,7 +247,7 @@ Partial Public Class CParameter
     Public Sub UpdateParameter( _
           ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, _
           ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment, _
-          ByVal a_FormatValueDB As Boolean)
+          Optional ByVal a_FormatValueDB As Boolean = True)
 
         Try
 

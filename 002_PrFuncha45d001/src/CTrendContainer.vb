@@ -80,7 +80,7 @@ Public Class CTrendContainer
 
 #Region " Interface implementation IExternGUIControl "
 
-    Public Function Close() As Boolean
+    Public Function Close() As Boolean Implements IExternGUIControl.Close
         Dim result As Boolean = False
         ' Confirmation is only asked when there is data or a recording is running.
         If m_RecordDataAvailable Or m_RecordingRunning Then
