@@ -1,0 +1,29 @@
+Imports PrFunc_ha45d001.LibTypesPublic
+
+Public Class CParameterTests
+
+    <Fact>
+    Public Sub ShowsTheValueInTheArgumentsFormatMarksItInvalidAndHandsATypedValueOn()
+        Dim env As New CAppEnvironment With {.Language = "eng"}
+        Dim args() As IFunctionArgument = {New CFunctionArgument With {.Value = "12.34567", .ParameterFlags = TParameterFlags.invalid},
+                                          New CFunctionArgument With {.Value = ""},
+                                          New CFunctionArgument With {.Value = "%5.2lf"}}
+        Dim changed As New List(Of String)
+
+        Using prm As New CParameter(eParameterType.Value, 0, args, env, New JALDETO.GUI.CJaldetoPrivateGUITranslator(env), args(2).Value)
+            AddHandler prm.ValueChanged, Sub(sender, value) changed.Add(value)
+            Assert.Equal("12.35", prm.Value)
+            Assert.True(prm.PrmInvalid)
+
+            Dim box As TextBox = CType(prm.Controls("TextBox1"), TextBox)
+            box.Text = "7.5"
+            box.Text = "7.5x"
+            Assert.Equal({"7.5"}, changed)
+
+            args(0).ParameterFlags = 0
+            prm.UpdateParameter(args, env, True)
+            Assert.False(prm.PrmInvalid)
+        End Using
+    End Sub
+
+End Class
