@@ -156,12 +156,12 @@ Namespace JALDETO.GUI
             If m_Context Is Nothing Then l_Raise(Nothing) Else m_Context.Post(l_Raise, Nothing)
         End Sub
 
-        ''' <summary>The error of a batch sent while no device is connected.</summary>
+        ''' <summary>The error of a batch sent while no device is connected: a link failure, code 0 (handlers read ResponseCode(0)).</summary>
         Private Class CNotConnected
             Implements ICommunicationItemEventArgs
 
             Public ReadOnly Property Item As String = "" Implements ICommunicationItemEventArgs.Item
-            Public ReadOnly Property ResponseCode As Byte() = New Byte() {} Implements ICommunicationItemEventArgs.ResponseCode
+            Public ReadOnly Property ResponseCode As Byte() = New Byte() {0} Implements ICommunicationItemEventArgs.ResponseCode
             Public ReadOnly Property ResponseCodeClass As TResponseCodeClass = TResponseCodeClass.rccCommunication Implements ICommunicationItemEventArgs.ResponseCodeClass
             Public ReadOnly Property ResponseCodeText As String = "Device not connected" Implements ICommunicationItemEventArgs.ResponseCodeText
         End Class
