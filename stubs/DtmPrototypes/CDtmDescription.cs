@@ -1,0 +1,71 @@
+// Stand-in for the DTM vendor framework: the DTM's description (XMLData\DTMDataModel.xml) as the
+// framework reads it: the device parameters, the functions and each function's arguments.
+using System;
+using System.Collections.Generic;
+using System.Data;
+
+namespace JALDETO.DtmMainPrototypes
+{
+    public class CDtmParameter
+    {
+        public string Name, Item, Default, Unit, Range, Format, Comment;
+        public int Flags;
+    }
+
+    /// <summary>An argument: bound to a parameter of the store, or a constant value.</summary>
+    public class CDtmArgument
+    {
+        public string Parameter, Value;
+    }
+
+    public class CDtmFunction
+    {
+        public string Name, Factory;
+        public List<CDtmArgument> Arguments = new List<CDtmArgument>();
+    }
+
+    public class CDtmDescription
+    {
+        public Dictionary<string, CDtmParameter> Parameters = new Dictionary<string, CDtmParameter>();
+        public List<CDtmFunction> Functions = new List<CDtmFunction>();
+
+        public static CDtmDescription Load(string file)
+        {
+            var data = new DataSet();
+            data.ReadXml(file);
+            var description = new CDtmDescription();
+            foreach (DataRow row in data.Tables["Parameter"].Rows)
+            {
+                var parameter = new CDtmParameter
+                {
+                    Name = Text(row, "Name"), Item = Text(row, "Item"), Default = Text(row, "Default"),
+                    Unit = Text(row, "Unit"), Range = Text(row, "Range"), Format = Text(row, "Format"),
+                    Comment = Text(row, "Comment")
+                };
+                int.TryParse(Text(row, "Flags"), out parameter.Flags);
+                description.Parameters.Add(parameter.Name, parameter);
+            }
+            var functions = new Dictionary<string, CDtmFunction>();
+            foreach (DataRow row in data.Tables["Function"].Rows)
+            {
+                var function = new CDtmFunction { Name = Text(row, "Name"), Factory = Text(row, "Factory") };
+                functions.Add(function.Name, function);
+                description.Functions.Add(function);
+            }
+            foreach (DataRow row in data.Tables["Argument"].Rows)
+            {
+                List<CDtmArgument> list = functions[Text(row, "Function")].Arguments;
+                int index = int.Parse(Text(row, "Index"));
+                while (list.Count <= index)
+                    list.Add(new CDtmArgument { Parameter = "", Value = "" });
+                list[index] = new CDtmArgument { Parameter = Text(row, "Parameter"), Value = Text(row, "Value") };
+            }
+            return description;
+        }
+
+        private static string Text(DataRow row, string column)
+        {
+            return row.Table.Columns.Contains(column) && !row.IsNull(column) ? (string)row[column] : "";
+        }
+    }
+}
