@@ -176,6 +176,15 @@ namespace JALDETO.DtmMainPrototypes
                         a.Value = value;
         }
 
+        /// <summary>The store's value of the device item, or null when no parameter has it.</summary>
+        public string StoredDeviceValue(string item)
+        {
+            foreach (CFunctionArgument p in Store.Values)
+                if (p.CommunicationItem == item)
+                    return p.Value;
+            return null;
+        }
+
         private static void CheckRange(CFunctionArgument p)
         {
             if (InRange(p.Value, p.Range))
