@@ -1,0 +1,78 @@
+Imports System.Linq
+Imports System.Reflection
+Imports Frame
+Imports Transmitter
+
+''' <summary>
+''' The program as its start joins it: the frame with the DTM and its GUI control, online with the
+''' simulated transmitter unless asked otherwise. Functions open through the DTM's function menu.
+''' Every message the functions show, through the environment or as a message box, is recorded and
+''' answered with the next of Answers (OK when none is left).
+''' </summary>
+Friend Class DtmSession
+    Implements IDisposable
+
+    Public ReadOnly Frame As CFrame
+    Public ReadOnly Messages As New List(Of String)
+    Public ReadOnly Answers As New Queue(Of DialogResult)
+    Private ReadOnly m_Timer As New Timer With {.Interval = 50}
+
+    Public Sub New(Optional ByVal a_Online As Boolean = True)
+        Frame = CFrame.Open(AppDomain.CurrentDomain.BaseDirectory)
+        Frame.Show()
+        Frame.Dtm.Environment.MessageAnswer = Function(text, caption, buttons, icon, defaultButton) Answer(text)
+        AddHandler m_Timer.Tick, AddressOf AnswerMessageBoxes
+        m_Timer.Start()
+        If a_Online Then Frame.Connect()
+    End Sub
+
+    Public ReadOnly Property Device As CTransmitter
+        Get
+            Return Frame.Device
+        End Get
+    End Property
+
+    ''' <summary>Clicks the function's entry in the DTM's menu and gives the function that opened.</summary>
+    Public Function Open(ByVal a_Name As String) As IExternGUIControl
+        For Each l_Item As ToolStripItem In Frame.GuiControl.FunctionMenu
+            If l_Item.Text = a_Name Then l_Item.PerformClick()
+        Next
+        Assert.NotNull(Frame.GuiControl.OpenedFunction)
+        Return Frame.GuiControl.OpenedFunction
+    End Function
+
+    ''' <summary>Lets the frame run until the condition holds; fails after the timeout.</summary>
+    Public Sub WaitUntil(ByVal a_Condition As Func(Of Boolean), Optional ByVal a_TimeoutMs As Integer = 20000)
+        Dim l_Clock As Stopwatch = Stopwatch.StartNew()
+        Do Until a_Condition()
+            Assert.True(l_Clock.ElapsedMilliseconds < a_TimeoutMs, "timed out waiting")
+            Application.DoEvents()
+            Threading.Thread.Sleep(5)
+        Loop
+    End Sub
+
+    ''' <summary>The value the DTM's store holds for a parameter.</summary>
+    Public Function Stored(ByVal a_Parameter As String) As String
+        Return Frame.Dtm.Store(a_Parameter).Value
+    End Function
+
+    Private Function Answer(ByVal a_Text As String) As DialogResult
+        Messages.Add(a_Text)
+        If Answers.Count > 0 Then Return Answers.Dequeue()
+        Return DialogResult.OK
+    End Function
+
+    Private Sub AnswerMessageBoxes(ByVal sender As Object, ByVal e As EventArgs)
+        For Each l_Form As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            Dim l_Text As FieldInfo = l_Form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            If l_Text IsNot Nothing AndAlso l_Form.Visible Then l_Form.DialogResult = Answer(CStr(l_Text.GetValue(l_Form)))
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Dispose()
+        Frame.GuiControl.CloseFunction()
+        Frame.Dispose()
+    End Sub
+
+End Class
