@@ -2,19 +2,6 @@
 ' and their line, symbol and fill styles.
 Namespace C1.Win.C1Chart
 
-    Friend Module ChartUtil
-        ''' <summary>Stores value and tells whether it differed, so that writing the current value changes nothing.</summary>
-        Friend Function Differs(Of T)(ByRef field As T, ByVal value As T) As Boolean
-            If Object.Equals(field, value) Then Return False
-            field = value
-            Return True
-        End Function
-
-        Friend Function Finite(ByVal v As Double) As Boolean
-            Return Not Double.IsNaN(v) AndAlso Not Double.IsInfinity(v)
-        End Function
-    End Module
-
     Public Class ChartGroups
         Private ReadOnly m_Groups() As ChartGroup
 
