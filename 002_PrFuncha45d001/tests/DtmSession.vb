@@ -56,6 +56,17 @@ Friend Class DtmSession
         Return Frame.Dtm.Store(a_Parameter).Value
     End Function
 
+    ''' <summary>The first control of type T under a_Root (depth first) that the condition accepts.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal a_Root As Control, Optional ByVal a_Condition As Func(Of T, Boolean) = Nothing) As T
+        For Each l_Child As Control In a_Root.Controls
+            Dim l_Found As T = TryCast(l_Child, T)
+            If l_Found IsNot Nothing AndAlso (a_Condition Is Nothing OrElse a_Condition(l_Found)) Then Return l_Found
+            l_Found = Find(l_Child, a_Condition)
+            If l_Found IsNot Nothing Then Return l_Found
+        Next
+        Return Nothing
+    End Function
+
     Private Function Answer(ByVal a_Text As String) As DialogResult
         Messages.Add(a_Text)
         If Answers.Count > 0 Then Return Answers.Dequeue()
