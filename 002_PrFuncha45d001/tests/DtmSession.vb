@@ -7,7 +7,8 @@ Imports Transmitter
 ''' The program as its start joins it: the frame with the DTM and its GUI control, online with the
 ''' simulated transmitter unless asked otherwise. Functions open through the DTM's function menu.
 ''' Every message the functions show, through the environment or as a message box, is recorded and
-''' answered with the next of Answers (OK when none is left).
+''' answered with the next of Answers (OK when none is left). A file dialog gets the next of FileNames,
+''' or is cancelled when none is left.
 ''' </summary>
 Friend Class DtmSession
     Implements IDisposable
@@ -15,6 +16,7 @@ Friend Class DtmSession
     Public ReadOnly Frame As CFrame
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Queue(Of DialogResult)
+    Public ReadOnly FileNames As New Queue(Of String)
     Private ReadOnly m_Timer As New Timer With {.Interval = 50}
 
     Public Sub New(Optional ByVal a_Online As Boolean = True)
@@ -77,7 +79,21 @@ Friend Class DtmSession
         For Each l_Form As Form In Application.OpenForms.Cast(Of Form)().ToList()
             Dim l_Text As FieldInfo = l_Form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             If l_Text IsNot Nothing AndAlso l_Form.Visible Then l_Form.DialogResult = Answer(CStr(l_Text.GetValue(l_Form)))
+            Dim l_Owner As FieldInfo = l_Form.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim l_Dialog As FileDialog = If(l_Owner Is Nothing, Nothing, TryCast(l_Owner.GetValue(l_Form), FileDialog))
+            If l_Dialog IsNot Nothing AndAlso l_Form.Visible Then AnswerFileDialog(l_Form, l_Dialog)
         Next
+    End Sub
+
+    ''' <summary>Types the next file name into the dialog (Mono's own fields) and confirms it; cancels when there is none.</summary>
+    Private Sub AnswerFileDialog(ByVal a_Form As Form, ByVal a_Dialog As FileDialog)
+        If FileNames.Count = 0 Then
+            a_Form.DialogResult = DialogResult.Cancel
+            Return
+        End If
+        Dim l_Field = Function(a_Name As String) GetType(FileDialog).GetField(a_Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(a_Dialog)
+        CType(l_Field("fileNameComboBox"), ComboBox).Text = FileNames.Dequeue()
+        CType(l_Field("openSaveButton"), Button).PerformClick()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
