@@ -426,9 +426,8 @@ Friend Class CPassWord
             '20100601 wg. Enabled=False in ICommunication_WriteAsyncEvent
             If bIsOffline Then
                 ' Offline with service or master chosen, the panel is locked after the sixth digit
-                ' and enabled while the entry is shorter. m_InputSelectionStart stays 0 until a
-                ' digit has been entered, so until then the value set from the connection stands.
-                If ComboBox1.SelectedIndex >= 2 AndAlso m_InputSelectionStart > 0 Then
+                ' and enabled while the entry is shorter, also before the first digit.
+                If ComboBox1.SelectedIndex >= 2 Then
                     If m_InputSelectionStart = 6 Then
                         Me.Enabled = False
                     Else

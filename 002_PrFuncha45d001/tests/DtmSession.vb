@@ -69,6 +69,22 @@ Friend Class DtmSession
         Return Nothing
     End Function
 
+    ''' <summary>Clicks a control as the mouse does, also one without PerformClick (a label).</summary>
+    Public Shared Sub Click(ByVal a_Control As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a_Control, New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Sends a key to a control as the keyboard does: key down, its character (if it has one), key up.</summary>
+    Public Shared Sub Key(ByVal a_Control As Control, ByVal a_Key As Keys, Optional ByVal a_Char As Char = ChrW(0))
+        Dim l_WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim l_Messages As New List(Of Message) From {Message.Create(a_Control.Handle, &H100, New IntPtr(a_Key), IntPtr.Zero)}
+        If a_Char <> ChrW(0) Then l_Messages.Add(Message.Create(a_Control.Handle, &H102, New IntPtr(AscW(a_Char)), IntPtr.Zero))
+        l_Messages.Add(Message.Create(a_Control.Handle, &H101, New IntPtr(a_Key), IntPtr.Zero))
+        For Each l_Message As Message In l_Messages
+            l_WndProc.Invoke(a_Control, New Object() {l_Message})
+        Next
+    End Sub
+
     Private Function Answer(ByVal a_Text As String) As DialogResult
         Messages.Add(a_Text)
         If Answers.Count > 0 Then Return Answers.Dequeue()
