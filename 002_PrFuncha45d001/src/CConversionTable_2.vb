@@ -9,7 +9,7 @@ Partial Friend Class CConversionTable_2
   Inherits JALDETO.GUI.CJaldetoAuxPrivateGUI
 
   'Constants...
-  Private Const CURRENT_OUTPUT_FUNCTION_IDX As Integer = 69
+  Private Const CURRENT_OUTPUT_FUNCTION_IDX As Integer = 71
   Private Const LEVEL_COLUMN_IDX As Integer = 1
   Private Const VOLUME_COLUMN_IDX As Integer = 2
   'Table length unit
@@ -41,7 +41,7 @@ Partial Friend Class CConversionTable_2
   Private m_DisplayVolumeFormat As String
   Private m_LevelText As String
   Private m_VolumeText As String
-  Private m_Prms(1) As CParameter
+  Private m_Prms(2) As CParameter
   Private m_SrcRaiseUpdate As CParameter
   Private m_DataFromExternalControlUpdated As Boolean
 
@@ -141,6 +141,7 @@ Partial Friend Class CConversionTable_2
     ' Local index 0 is bound to the LengthUnit argument and local index 1 to VolumeUnit.
     ' PRM_LEN_UNIT_IDX and PRM_VOL_UNIT_IDX address them in m_Prms.
     AddParameter(1, eConversionTableHeader.VolumeUnit, eParameterType.ComboBox)
+    AddParameter(PRM_FREE_UNIT_IDX, eConversionTableHeader.ConvUnitOnHMI, eParameterType.ComboBox)
     ' Each call ReDims its own arrays, so the initial and actual tables never share storage.
     CreateTable(m_InitialTable, a_args, a_env)
     CreateTable(m_ActualTable, a_args, a_env)

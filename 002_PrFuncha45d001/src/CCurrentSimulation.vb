@@ -77,11 +77,11 @@ Public Class CCurrentSimulation
                 m_P_Index_4mA = CONVERSION_0_per
                 m_P_Index_20mA = CONVERSION_100_per
                 m_ProcessDisplayFormat = a_args(DISPLAY_FORMAT_VOLUME).Value
-            Case 4
+            Case 5
                 m_P_Index_4mA = REFLECTION_0_per
                 m_P_Index_20mA = REFLECTION_100_per
                 m_ProcessDisplayFormat = "%3.0lf"
-            Case 8
+            Case 4
                 m_P_Index_4mA = ULLAGE_0_per
                 m_P_Index_20mA = ULLAGE_100_per
                 m_ProcessDisplayFormat = a_args(DISPLAY_FORMAT_VOLUME).Value
@@ -166,7 +166,7 @@ Public Class CCurrentSimulation
         ' The timer stops before transfers are aborted, so no tick starts a new write during
         ' disposal.
         Timer1.Enabled = False
-        ICommunication.abortAllAsync()
+        If ICommunication IsNot Nothing Then ICommunication.abortAllAsync()
         Dispose(True)
         Return (MyBase.Close())
     End Function
@@ -488,7 +488,7 @@ Public Class CCurrentSimulation
     Private Sub TransactionFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         m_StopSimulation = True
         Timer1.Enabled = False
-        ICommunication.abortAllAsync()
+        If ICommunication IsNot Nothing Then ICommunication.abortAllAsync()
         Me.AppEnvironment.ShowMessage(Translator.GetEntry("SetCurr_CommunicationError") & ControlChars.NewLine & a_args.ResponseCodeText, lblHeader.Text, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         ' UNDEFINED makes Close ask for confirmation, as FIXED does. Both buttons are enabled so
         ' either action can be retried.

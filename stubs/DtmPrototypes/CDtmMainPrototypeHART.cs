@@ -67,6 +67,15 @@ namespace JALDETO.DtmMainPrototypes
         {
         }
 
+        /// <summary>Writes the store's values of the device parameters to the device; offline the progress fails at once.</summary>
+        public void Download(CompleteDeviceProgress progress)
+        {
+            if (Environment.Communication == null)
+                progress(0, "Device not connected");
+            else
+                Environment.Communication.writeCompleteDeviceAsync(progress);
+        }
+
         public CDtmFunction GetFunction(string name)
         {
             CDtmFunction function = Description.Functions.Find(f => f.Name == name);
