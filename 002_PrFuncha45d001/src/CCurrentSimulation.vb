@@ -488,7 +488,7 @@ Public Class CCurrentSimulation
     Private Sub TransactionFinishedWithError(ByVal a_args As ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         m_StopSimulation = True
         Timer1.Enabled = False
-        If ICommunication IsNot Nothing Then ICommunication.abortAllAsync()
+        ICommunication.abortAllAsync()
         Me.AppEnvironment.ShowMessage(Translator.GetEntry("SetCurr_CommunicationError") & ControlChars.NewLine & a_args.ResponseCodeText, lblHeader.Text, MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         ' UNDEFINED makes Close ask for confirmation, as FIXED does. Both buttons are enabled so
         ' either action can be retried.

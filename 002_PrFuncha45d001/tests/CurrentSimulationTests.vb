@@ -70,17 +70,14 @@ Public Class CurrentSimulationTests
     End Sub
 
     <Fact>
-    Public Sub OfflineSetCurrentFailsWithItsMessageAndThePanelCloses()
+    Public Sub OfflineThePanelSaysTheDeviceIsNotConnectedAndCloses()
         Using s As New DtmSession(False)
             Dim panel As CCurrentSimulation = CType(s.Open("Current output simulation"), CCurrentSimulation)
-            panel.btnStart.PerformClick()
-            s.WaitUntil(Function() s.Messages.Count = 1)
-            Assert.StartsWith(panel.Translator.GetEntry("SetCurr_CommunicationError"), s.Messages(0))
-            Assert.True(panel.btnStart.Enabled)
+            Assert.Equal({panel.Translator.GetEntry("msg_DeviceIsNotConnected")}, s.Messages)
+            Assert.False(panel.Enabled)
 
-            s.Answers.Enqueue(DialogResult.Yes)
             Assert.True(s.Frame.GuiControl.CloseFunction())
-            Assert.Equal(panel.Translator.GetEntry("SetCurr_OutputStillFixed"), s.Messages(1))
+            Assert.Single(s.Messages)
         End Using
     End Sub
 
