@@ -24,7 +24,7 @@ Public Class CCompleteSetup
     Const OFFSET_PRM_3 = PRM_NUM_1 + PRM_NUM_2 + OFFSET_PRM_1
     Const PRM_NUM_3 = 0
     Const OFFSET_PRM_4 = PRM_NUM_1 + PRM_NUM_2 + PRM_NUM_3 + OFFSET_PRM_1
-    Const PRM_NUM_4 = 56
+    Const PRM_NUM_4 = 60
 
     Private m_State As Integer
 
@@ -162,7 +162,7 @@ Public Class CCompleteSetup
         i_methIdx = eMethodNames.CurrentOutputSetup
         m_MethodInfo(i_methIdx).Name = eMethodNames.CurrentOutputSetup
         ' CurrentOutputSetup takes the second block (arguments 46 to 78) and EmptySpectrumSetup
-        ' below takes the fourth (79 to 134), so the block number does not follow the enum order.
+        ' below takes the fourth (79 to 138), so the block number does not follow the enum order.
         m_MethodInfo(i_methIdx).PrmOffset = OFFSET_PRM_2
         m_MethodInfo(i_methIdx).PrmNum = PRM_NUM_2
         m_MethodInfo(i_methIdx).ExecutionResult = eExecutionResult.Initial
@@ -326,8 +326,8 @@ Public Class CCompleteSetup
             Dim i_methIdx As Integer = a_MethodName
 
             ' The bound is PrmNum, so this holds PrmNum + 1 entries: the state slot plus the
-            ' method's block. For EmptySpectrumSetup that is 57 entries, filled from arguments 79
-            ' to 134.
+            ' method's block. For EmptySpectrumSetup that is 61 entries, filled from arguments 79
+            ' to 138.
             Dim iargs(m_MethodInfo(i_methIdx).PrmNum) As IFunctionArgument
 
 

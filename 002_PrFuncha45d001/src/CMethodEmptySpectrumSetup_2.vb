@@ -1047,6 +1047,7 @@ Partial Friend Class CMethodEmptySpectrumSetup_2
                 n = now2.ToString(System.Globalization.DateTimeFormatInfo.CurrentInfo.RFC1123Pattern, System.Globalization.CultureInfo.InvariantCulture)
                 If m_CompleteUploading = True Then m_LastUploadingTime = n Else m_LastDownloadingTime = n
 
+                Me.SetButtonState(True, True)
                 Me.UpdateGUI(True)
             End If
         End If

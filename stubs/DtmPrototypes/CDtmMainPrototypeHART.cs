@@ -139,20 +139,31 @@ namespace JALDETO.DtmMainPrototypes
         /// <summary>
         /// Takes the values of a function's bound arguments into the store: a changed value is
         /// flagged modified, a value out of its range invalid; the arguments get the store's flags.
+        /// Where several arguments are bound to one parameter, the one changed wins and the
+        /// others get its value.
         /// </summary>
         public void StoreArguments(CDtmFunction function, IFunctionArgument[] args)
         {
+            var changed = new Dictionary<string, string>();
+            for (int i = 0; i < args.Length && i < function.Arguments.Count; i++)
+            {
+                string name = function.Arguments[i].Parameter;
+                if (name != "" && args[i] != null && args[i].Value != Store[name].Value && !changed.ContainsKey(name))
+                    changed.Add(name, args[i].Value);
+            }
             for (int i = 0; i < args.Length && i < function.Arguments.Count; i++)
             {
                 string name = function.Arguments[i].Parameter;
                 if (name == "" || args[i] == null)
                     continue;
                 CFunctionArgument p = Store[name];
-                if (args[i].Value != p.Value)
+                if (changed.ContainsKey(name) && p.Value != changed[name])
                 {
-                    p.Value = args[i].Value;
+                    p.Value = changed[name];
                     p.ParameterFlags |= TParameterFlags.modified;
                 }
+                if (args[i].Value != p.Value)
+                    args[i].Value = p.Value;
                 p.TreeItemFlags = args[i].TreeItemFlags;
                 CheckRange(p);
                 const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
