@@ -57,7 +57,7 @@ Public Class CMethodCurrentCalibration
             Dim m_Translator As JALDETO.GUI.CJaldetoPrivateGUITranslator
             m_Translator = Me.Translator
             With m_Translator
-                Me.AppEnvironment.ShowMessage(.GetEntry("msg_MethodInProgress"), .GetEntry("Ctrl_CurrentOutputSetup"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+                Me.AppEnvironment.ShowMessage(.GetEntry("msg_MethodInProgress"), .GetEntry("Ctrl_MethodCurrentCalibration"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             End With
             Return False
         End If

@@ -551,7 +551,7 @@ Partial Friend Class CMethodCurrentOutputSetup
                                 ' Without a communication item for the output function, the values
                                 ' can only be kept in the database, not written to the device.
                                 If FunctionArguments(3).CommunicationItem <> "" Then
-                                    If AppEnvironment.ShowMessage(Translator.GetEntry("msg_WouldYouLikeStore"), Translator.GetEntry("Ctrl_InstallationSetup"), _
+                                    If AppEnvironment.ShowMessage(Translator.GetEntry("msg_WouldYouLikeStore"), Translator.GetEntry("Ctrl_CurrentOutputSetup"), _
                                         MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                                         ' The form stays disabled until the base class reports
                                         ' that the communication has finished, with or without
@@ -562,7 +562,7 @@ Partial Friend Class CMethodCurrentOutputSetup
                                         Call UpdateDB(False, CLibTypes.eMethodUpdateInfo.TerminateFinish)
                                     End If
                                 Else
-                                    If AppEnvironment.ShowMessage(Translator.GetEntry("msg_DataStoredInDBOnly"), Translator.GetEntry("Ctrl_InstallationSetup"), _
+                                    If AppEnvironment.ShowMessage(Translator.GetEntry("msg_DataStoredInDBOnly"), Translator.GetEntry("Ctrl_CurrentOutputSetup"), _
                                         MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
                                         ' Confirming the database-only message keeps the page on
                                         ' the summary step.

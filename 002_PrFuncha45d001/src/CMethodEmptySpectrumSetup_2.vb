@@ -699,7 +699,7 @@ Partial Friend Class CMethodEmptySpectrumSetup_2
                 If Not ActualState.Prm Is Nothing Then
                     For Each SingleParam In ActualState.Prm
                         If SingleParam.PrmInvalid Then
-                            Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry("msg_InvalidParameter"), Me.Translator.GetEntry("Ctrl_InstallationSetup"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+                            Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry("msg_InvalidParameter"), Me.Translator.GetEntry("Ctrl_EmptySpectrumSetup"), MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                             Me.State = m_ActualState
                             Exit Sub
                         End If

@@ -238,4 +238,160 @@ Public Class SetupWizardTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub NextIsRefusedOnAnInvalidValueOrInput()
+        Using s As New DtmSession()
+            Dim w As IExternGUIControl = s.Open("Installation setup")
+            Press(w, "Next")
+            Row(w, 1).TextBox1.Text = "99"
+            Press(w, "Next")
+            Assert.Equal({CType(w, CMethodInstallationSetup).Translator.GetEntry("msg_InvalidParameter")}, s.Messages)
+            Assert.NotNull(Row(w, 1))
+            Press(w, "Cancel")
+
+            Dim c As CMethodCurrentCalibration = CType(s.Open("Current output calibration"), CMethodCurrentCalibration)
+            Press(c, "Next")
+            s.WaitUntil(Function() c.Enabled AndAlso c.TextBox1.Visible)
+            c.TextBox1.Text = "abc"
+            Press(c, "Next")
+            c.TextBox1.Text = "9"
+            Press(c, "Next")
+            Assert.Equal({c.Translator.GetEntry("msg_IncorrectInput"), c.Translator.GetEntry("MethodCurrentCalibration_ValueOutOfRange") & "4..8"},
+                         s.Messages.GetRange(1, 2))
+            Assert.Equal("4", DeviceValue(s, "Cmd45.MeasuredCurrent"))
+            Press(c, "Cancel")
+            s.WaitUntil(Function() c.Enabled)
+            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CancelRestoresTheValuesTheWizardChanged()
+        Using s As New DtmSession()
+            Dim w As IExternGUIControl = s.Open("Installation setup")
+            Press(w, "Next")
+            Row(w, 1).TextBox1.Text = "12"
+            Press(w, "Next")
+            Choose(Row(w, 3), "2")
+            Press(w, "Cancel")
+            Assert.Equal({"10", "1"}, {s.Stored("Tank height"), s.Stored("Output function")})
+            Assert.True(Button(w, "Next").Enabled AndAlso Row(w, 3) Is Nothing)
+
+            w = s.Open("Current output setup")
+            Press(w, "Next")
+            Choose(Row(w, 3), "2")
+            Press(w, "Next")
+            Row(w, 13).TextBox1.Text = "3"
+            Press(w, "Cancel")
+            Assert.Equal({"1", "0"}, {s.Stored("Output function"), s.Stored("Distance at 4 mA")})
+            Assert.Equal({"10", "1", "0"}, {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OutputRangeOneTakesErrorModeTwoBackToZero()
+        Using s As New DtmSession()
+            s.Frame.Dtm.Store("Error mode").Value = "2"
+            Dim w As IExternGUIControl = s.Open("Current output setup")
+            For i As Integer = 1 To 3
+                Press(w, "Next")
+            Next
+            Choose(Row(w, 5), "1")
+            Assert.Equal("0", s.Stored("Error mode"))
+            Press(w, "Next")
+            Assert.Equal("0", Row(w, 7).Value)
+            Choose(Row(w, 7), "2")
+            Press(w, "Back")
+            Choose(Row(w, 5), "0")
+            Assert.Equal("2", s.Stored("Error mode"))
+        End Using
+    End Sub
+
+    ''' <summary>To the partial distance page of the empty spectrum setup, with the tank partly filled and the recording mode given.</summary>
+    Private Shared Sub ToPartialDistance(ByVal s As DtmSession, ByVal w As CMethodEmptySpectrumSetup_2, ByVal a_RecordingMode As String)
+        Press(w, "Next")
+        Choose(Row(w, 3), "2")
+        Press(w, "Next")
+        w.rbWithoutUpDownloading.Checked = True
+        Press(w, "Next")
+        Press(w, "Next")
+        Choose(Row(w, 5), a_RecordingMode)
+        Press(w, "Next")
+        s.WaitUntil(Function() w.Enabled AndAlso Row(w, 7) IsNot Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub EmptySpectrumJoinsTheSpectrumTypeAndOffsetsThePartialDistancePerLengthUnit()
+        Using s As New DtmSession()
+            Dim offsets As New Dictionary(Of String, Double) From {{"44", 0.98}, {"45", 0.3}, {"47", 11.8}, {"48", 30}, {"49", 300}}
+            Dim mode As Integer = 0
+            For Each unit As String In offsets.Keys
+                s.Frame.Dtm.Store("Length unit").Value = unit
+                s.Device.Write({"Var.LengthUnit"}, {unit})
+                Dim w As CMethodEmptySpectrumSetup_2 = CType(s.Open("Empty spectrum setup"), CMethodEmptySpectrumSetup_2)
+                mode = 1 - mode
+                ToPartialDistance(s, w, CStr(mode))
+                Assert.Equal(CStr(2 + mode), s.Stored("Spectrum type"))
+                Assert.InRange(Val(Row(w, 7).Value) - (Val(Row(w, 8).Value) - offsets(unit)), -0.0011, 0.0011)
+                Press(w, "Cancel")
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConversionTableOfAHorizontalCylinderAndAParshallFlumeRefusesANegativeOrFallingEntry()
+        Using s As New DtmSession()
+            Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
+            Press(w, "Next")
+            Press(w, "Next")
+            w.TankShape.SelectedIndex = 0
+            Press(w, "Next")
+            Assert.Equal({0.0, 0.0, 2.0, 15.708}, {CDbl(w.fgTable(1, 1)), CDbl(w.fgTable(1, 2)), CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
+
+            w.fgTable.Select(5, 2)
+            w.fgTable.BeginEdit(True)
+            w.fgTable.Editor.Text = "-1"
+            w.fgTable.EndEdit()
+            w.fgTable.Select(5, 1)
+            w.fgTable.BeginEdit(True)
+            w.fgTable.Editor.Text = "0.1"
+            w.fgTable.EndEdit()
+            Assert.Equal({w.Translator.GetEntry("ConversionTable_ValueLessZero"), w.Translator.GetEntry("ConversionTable_ValueIsSmall") & CStr(CSng(0.207))},
+                         s.Messages)
+            Assert.Equal(0.276, CDbl(w.fgTable(5, 1)))
+
+            Press(w, "Back")
+            Press(w, "Back")
+            Choose(Row(w, 4), "19")
+            Press(w, "Next")
+            Assert.Equal(5, w.FlumeType.SelectedIndex)
+            Press(w, "Next")
+            Assert.Equal({1.0, 2444.4, 807.469}, {CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2)), CDbl(w.fgTable(15, 2))})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OfflineTheDeviceIsNotConnectedAndValuesAreOnlyStored()
+        Using s As New DtmSession(False)
+            Dim e As IExternGUIControl = s.Open("Empty spectrum setup")
+            Press(e, "Next")
+            Dim c As IExternGUIControl = s.Open("Current output calibration")
+            Press(c, "Next")
+            Dim notConnected As String = CType(c, CMethodCurrentCalibration).Translator.GetEntry("msg_DeviceIsNotConnected")
+            Assert.Equal({notConnected, notConnected}, s.Messages)
+
+            Dim w As IExternGUIControl = s.Open("Installation setup")
+            Press(w, "Next")
+            Row(w, 1).TextBox1.Text = "12"
+            For i As Integer = 1 To 6
+                Press(w, "Next")
+            Next
+            s.Answers.Enqueue(DialogResult.No)
+            Press(w, "Next")
+            Assert.Equal(CType(w, CMethodInstallationSetup).Translator.GetEntry("msg_DataStoredInDBOnly"), s.Messages(2))
+            Assert.Equal("12", s.Stored("Tank height"))
+            Assert.False(Button(w, "Next").Enabled)
+        End Using
+    End Sub
+
 End Class

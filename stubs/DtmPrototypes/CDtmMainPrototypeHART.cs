@@ -56,10 +56,14 @@ namespace JALDETO.DtmMainPrototypes
             RTContext = context;
         }
 
-        /// <summary>Online with the given device connection, or offline with null.</summary>
+        /// <summary>Online with the given device connection, or offline with null; the open functions' arguments get or lose their communication items.</summary>
         public void SetCommunication(ICommunication communication)
         {
             Environment.Communication = communication;
+            foreach (IFunctionArgument[] args in m_openArguments)
+                foreach (IFunctionArgument a in args)
+                    if (a is CFunctionArgument f && Store.ContainsKey(f.Name))
+                        f.CommunicationItem = ItemOf(Store[f.Name]);
             CommunicationChanged?.Invoke(this, EventArgs.Empty);
         }
 
@@ -90,13 +94,19 @@ namespace JALDETO.DtmMainPrototypes
                 CFunctionArgument p = Store[a.Parameter];
                 args[i] = new CFunctionArgument
                 {
-                    Name = p.Name, CommunicationItem = p.CommunicationItem, DefaultValue = p.DefaultValue, Value = p.Value,
+                    Name = p.Name, CommunicationItem = ItemOf(p), DefaultValue = p.DefaultValue, Value = p.Value,
                     Unit = p.Unit, Range = p.Range, Comment = p.Comment, ErrorMessage = p.ErrorMessage,
                     TreeItemFlags = p.TreeItemFlags, ParameterFlags = p.ParameterFlags
                 };
             }
             m_openArguments.Add(args);
             return args;
+        }
+
+        /// <summary>A parameter's communication item as the functions see it: "" while offline (no device).</summary>
+        private string ItemOf(CFunctionArgument p)
+        {
+            return Environment.Communication == null ? "" : p.CommunicationItem;
         }
 
         /// <summary>The function is closed: its arguments no longer follow the device.</summary>
