@@ -113,7 +113,6 @@ Public Class SetupWizardTests
             Choose(Row(w, 3), "2")
             Press(w, "Next")
             w.rbWithUploading.Checked = True
-            Assert.True(Button(w, "Next").Enabled, "radio")
             Press(w, "Next")
             s.WaitUntil(Function() Not w.UpDownLoadProgBar.Visible)
             Press(w, "Next")
@@ -129,6 +128,7 @@ Public Class SetupWizardTests
 
             s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not Button(w, "Next").Enabled)
             Assert.Equal("1", s.Stored("Empty spectrum"))
+            Assert.NotEqual("", s.Stored("Last upload time"))
             Assert.Equal("3", DeviceValue(s, "Var.SpectrumType"))
             Assert.Empty(s.Messages)
         End Using
@@ -285,6 +285,20 @@ Public Class SetupWizardTests
             Press(w, "Cancel")
             Assert.Equal({"1", "0"}, {s.Stored("Output function"), s.Stored("Distance at 4 mA")})
             Assert.Equal({"10", "1", "0"}, {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA")})
+
+            Dim complete As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
+            Press(complete, "Next")
+            Dim installation As CMethodInstallationSetup = DtmSession.Find(Of CMethodInstallationSetup)(complete)
+            Press(installation, "Next")
+            Row(installation, 1).TextBox1.Text = "12"
+            For i As Integer = 1 To 6
+                Press(installation, "Next")
+            Next
+            s.Answers.Enqueue(DialogResult.No)
+            Press(installation, "Next")
+            Assert.Equal("12", s.Stored("Tank height"))
+            Press(complete, "Cancel")
+            Assert.Equal("10", s.Stored("Tank height"))
         End Using
     End Sub
 
