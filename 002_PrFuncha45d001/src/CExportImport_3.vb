@@ -654,10 +654,6 @@ Public Class CExportImport_3
             End If
 
             If TreatChange = "Back" Then
-                ' Back from step 0 stays at step 0.
-                If a_NewState > 0 Then
-                    a_NewState -= 1
-                End If
                 m_ActualState = CType(a_NewState, eState)
                 UpdateGUI()
                 Exit Sub
@@ -670,7 +666,6 @@ Public Class CExportImport_3
                     cbSelectAll.Checked = False
                     cbConfigData.Checked = False
                     cbConversionData.Checked = False
-                    cbEmptySpectrum.Visible = False
                     cbEmptySpectrum.Checked = False
                     cbServiceData.Checked = False
                     cbCalibData.Checked = False
@@ -696,7 +691,7 @@ Public Class CExportImport_3
                                     txtDeviceDescr.Text = ""
                                     If UploadDataFromFile(m_FileName) = False Then
                                         Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry("ExpImp_FileIsCorrupted"), _
-                                                                      "ExpImp_Header", _
+                                                                      Me.Translator.GetEntry("ExpImp_Header"), _
                                                                       MessageBoxButtons.OK, _
                                                                       MessageBoxIcon.Error, _
                                                                       MessageBoxDefaultButton.Button1)
@@ -725,7 +720,7 @@ Public Class CExportImport_3
                             End If
                         Else
                             Me.AppEnvironment.ShowMessage(Me.Translator.GetEntry("msg_PrivateDialogDisabled"), _
-                                                      "ExpImp_Header", _
+                                                      Me.Translator.GetEntry("ExpImp_Header"), _
                                                       MessageBoxButtons.OK, _
                                                       MessageBoxIcon.Information, _
                                                       MessageBoxDefaultButton.Button1)

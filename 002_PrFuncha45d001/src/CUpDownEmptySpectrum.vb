@@ -79,7 +79,7 @@ Public Class CUpDownEmptySpectrum
         m_TelDataLen = a_args(C_MaxTelDataLength).IntValue.ToString
 
         'Get Empty spectrum from DTM
-        m_ES_DTMRawData = a_args(C_StoreEmptySpectrum).Value
+        m_ES_DTMRawData = a_args(28).Value
         ' The chart is shown only when stored spectrum data exists.
         If m_ES_DTMRawData <> "" Then
             Me.ctlSpectrumDisplay.Visible = True

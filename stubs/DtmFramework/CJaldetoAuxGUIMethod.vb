@@ -144,7 +144,7 @@ Namespace JALDETO.GUI
             End Set
         End Property
 
-        ''' <summary>The state; the bar shows it within 0..Steps.</summary>
+        ''' <summary>The state; the bar shows it within 0..Steps and offers Back and Next again (the function may disable them after).</summary>
         Public Property State As Integer
             Get
                 Return m_State
@@ -152,6 +152,8 @@ Namespace JALDETO.GUI
             Set(ByVal a_value As Integer)
                 m_State = a_value
                 m_Progress.Value = Math.Min(Math.Max(a_value, 0), m_Progress.Maximum)
+                m_Back.Enabled = True
+                m_Next.Enabled = True
             End Set
         End Property
 
