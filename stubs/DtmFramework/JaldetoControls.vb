@@ -12,10 +12,17 @@ End Namespace
 
 Namespace JALDETO.GUI.Controls
 
-    ''' <summary>A button in the framework's look; StyleGuide and ParentBackColorWhite select the look only.</summary>
+    ''' <summary>
+    ''' A button in the framework's look, in Arial 9 unless the caller sets another font; StyleGuide and
+    ''' ParentBackColorWhite select the look only.
+    ''' </summary>
     Public Class CJaldetoButton
         Inherits Button
         Implements IJaldetoCtrl
+
+        Public Sub New()
+            Font = New Font("Arial", 9.0!)
+        End Sub
 
         Public Property StyleGuide As eStyleGuide
         Public Property ParentBackColorWhite As Boolean
