@@ -47,7 +47,7 @@ Public Class BlockJobsTests
             ' The DTM keeps a spectrum other than the device's; Download makes it the device's.
             Dim kept As String = uploaded.Substring(0, 48) & "3412" & uploaded.Substring(52)
             s.Frame.Dtm.Store("Empty spectrum data").Value = kept
-            s.Device.Write({"Var.ESEnable"}, {"0"})
+            s.Device.Write({"Var.ESEnable"}, {"0"})                       ' the store command after Download sets it again
             es = CType(s.Open("Empty spectrum upload and download"), CUpDownEmptySpectrum)
             s.Answers.Enqueue(DialogResult.Yes)
             es.btnDownload.PerformClick()
@@ -73,7 +73,7 @@ Public Class BlockJobsTests
                 s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "")
                 Dim spectrum As String = s.Stored("Empty spectrum data")
                 Dim values As Dictionary(Of String, String) = ConfigurationValues(s)
-                Export(s, file, True, "round trip")
+                Export(s, file, "round trip")
                 Assert.Equal("RADAR  DATA 1.00round trip", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(file), 0, 26))
 
                 s.Frame.Dtm.Store("Tag").Value = "OTHER"
@@ -131,11 +131,10 @@ Public Class BlockJobsTests
         Try
             Using s As New DtmSession()
                 Dim file As String = Path.Combine(folder, "tank.dat")
-                Export(s, file, True, "")
+                Export(s, file, "")
                 Dim level As String = s.Stored("L_1")
                 s.Frame.Dtm.Store("Tank height").Value = "21.5"
                 s.Frame.Dtm.Store("L_1").Value = "7.5"
-                s.Frame.Dtm.Store("Empty spectrum data").Value = ""
 
                 Dim wizard As CExportImport_3 = StartImport(s, file)
                 Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
@@ -185,11 +184,11 @@ Public Class BlockJobsTests
         Next
     End Sub
 
-    ''' <summary>Exports through the export and import wizard to the file; the wizard ends at its first step.</summary>
-    Private Shared Sub Export(ByVal s As DtmSession, ByVal a_File As String, ByVal a_WithSpectrum As Boolean, ByVal a_Comment As String)
+    ''' <summary>Exports through the export and import wizard, with the empty spectrum read from the device; the wizard ends at its first step.</summary>
+    Private Shared Sub Export(ByVal s As DtmSession, ByVal a_File As String, ByVal a_Comment As String)
         Dim wizard As CExportImport_3 = CType(s.Open("Configuration export and import"), CExportImport_3)
         wizard.rbActionExport.Checked = True
-        wizard.cbxExportES.Checked = a_WithSpectrum
+        wizard.cbxExportES.Checked = True
         s.FileNames.Enqueue(a_File)
         Click(wizard, "Next")
         s.WaitUntil(Function() wizard.pnl_Step2.Visible)
