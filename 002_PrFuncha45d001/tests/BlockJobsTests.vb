@@ -164,7 +164,7 @@ Public Class BlockJobsTests
 
     ''' <summary>
     ''' Logs in through the DTM's log-in function at a level, the password entered with the pad's key
-    ''' (0..3); the frame's user (user level 2, as --user-level 2 gives it) is offered service and master.
+    ''' (0..3); the frame's user (user level 2, as --userlevel 2 gives it) is offered service and master.
     ''' </summary>
     Private Shared Sub LogIn(ByVal s As DtmSession, ByVal a_Level As Integer, ByVal a_Key As Integer)
         s.Frame.Dtm.Environment.UserLevel = 2
