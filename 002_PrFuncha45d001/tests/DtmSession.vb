@@ -25,6 +25,8 @@ Friend Class DtmSession
         Frame.Dtm.Environment.MessageAnswer = Function(text, caption, buttons, icon, defaultButton) Answer(text)
         AddHandler m_Timer.Tick, AddressOf AnswerMessageBoxes
         m_Timer.Start()
+        ' As a DTM that has read its device before: connecting asks no read-once question.
+        Frame.Dtm.Store("Device data read").Value = "DATA_READ"
         If a_Online Then Frame.Connect()
     End Sub
 

@@ -1,5 +1,5 @@
 // Stand-in for the DTM vendor framework: the DTM's description (XMLData\DTMDataModel.xml) as the
-// framework reads it: the device parameters, the functions and each function's arguments.
+// framework reads it: the device parameters, the functions, the hooks and the arguments of each.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -24,10 +24,17 @@ namespace JALDETO.DtmMainPrototypes
         public List<CDtmArgument> Arguments = new List<CDtmArgument>();
     }
 
+    /// <summary>A framework function that the DTM calls at a moment: Factory is its Class.Method.</summary>
+    public class CDtmHook : CDtmFunction
+    {
+        public string Moment, Parameter;
+    }
+
     public class CDtmDescription
     {
         public Dictionary<string, CDtmParameter> Parameters = new Dictionary<string, CDtmParameter>();
         public List<CDtmFunction> Functions = new List<CDtmFunction>();
+        public List<CDtmHook> Hooks = new List<CDtmHook>();
 
         public static CDtmDescription Load(string file)
         {
@@ -51,6 +58,15 @@ namespace JALDETO.DtmMainPrototypes
                 var function = new CDtmFunction { Name = Text(row, "Name"), Factory = Text(row, "Factory") };
                 functions.Add(function.Name, function);
                 description.Functions.Add(function);
+            }
+            foreach (DataRow row in data.Tables["Hook"].Rows)
+            {
+                var hook = new CDtmHook
+                {
+                    Name = Text(row, "Name"), Moment = Text(row, "Moment"), Parameter = Text(row, "Parameter"), Factory = Text(row, "Method")
+                };
+                functions.Add(hook.Name, hook);
+                description.Hooks.Add(hook);
             }
             foreach (DataRow row in data.Tables["Argument"].Rows)
             {

@@ -1,6 +1,7 @@
 // Stand-in for the DTM vendor framework: the base of a HART DTM's main object. It keeps the
 // installation path and the runtime context that the frame attaches, reads the DTM's description,
-// keeps the parameter store, and creates the device functions with their arguments.
+// keeps the parameter store, creates the device functions with their arguments, and calls the
+// description's hooks when it connects, reads, writes and changes its parameters.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -20,6 +21,17 @@ namespace JALDETO.DtmMainPrototypes
 
         private readonly List<IFunctionArgument[]> m_openArguments = new List<IFunctionArgument[]>();
 
+        // The store's parameters changed since the last Settle: their values before, the ones whose
+        // Change hooks are still to run, and all whose state goes out to the open functions.
+        private readonly Dictionary<string, string> m_before = new Dictionary<string, string>();
+        private readonly Queue<string> m_changes = new Queue<string>();
+        private readonly HashSet<string> m_touched = new HashSet<string>();
+
+        // The connect in progress: its hooks still to call, the parameter being read for the next.
+        private ICommunication m_connection;
+        private Queue<CDtmHook> m_connecting;
+        private string m_connectRead;
+
         public CDtmMainPrototypeHART(string installationPath)
         {
             InstallationPath = installationPath;
@@ -31,6 +43,7 @@ namespace JALDETO.DtmMainPrototypes
                     Unit = p.Unit, Range = p.Range, Comment = p.Comment, TreeItemFlags = (TTreeItemFlags)p.Flags
                 });
             Environment = new CAppEnvironment { AppPath = installationPath, Language = "eng", PrivateDialogEnabled = true };
+            Settle();
         }
 
         /// <summary>The folder the DTM was installed to.</summary>
@@ -75,8 +88,16 @@ namespace JALDETO.DtmMainPrototypes
             return function;
         }
 
-        /// <summary>The function's arguments in index order: copies of the store's parameters, or constants.</summary>
+        /// <summary>The function's arguments in index order: copies of the store's parameters (their ranges and defaults computed now), or constants.</summary>
         public IFunctionArgument[] CreateArguments(CDtmFunction function)
+        {
+            Settle();
+            IFunctionArgument[] args = NewArguments(function);
+            m_openArguments.Add(args);
+            return args;
+        }
+
+        private IFunctionArgument[] NewArguments(CDtmFunction function)
         {
             var args = new IFunctionArgument[function.Arguments.Count];
             for (int i = 0; i < args.Length; i++)
@@ -95,7 +116,6 @@ namespace JALDETO.DtmMainPrototypes
                     TreeItemFlags = p.TreeItemFlags, ParameterFlags = p.ParameterFlags
                 };
             }
-            m_openArguments.Add(args);
             return args;
         }
 
@@ -111,21 +131,26 @@ namespace JALDETO.DtmMainPrototypes
         /// </summary>
         public IExternGUIControl CreateFunction(CDtmFunction function, IFunctionArgument[] args)
         {
-            Assembly functions = LoadPrivateFunctions();
-            string name = PrivateFunctionsAssembly + "." + function.Factory;
-            int dot = name.LastIndexOf('.');
-            MethodInfo factory = functions.GetType(name.Substring(0, dot))?.GetMethod(name.Substring(dot + 1), BindingFlags.Public | BindingFlags.Static);
+            MethodInfo factory = FindMethod(function.Factory);
             try
             {
                 if (factory != null)
                     return (IExternGUIControl)factory.Invoke(null, new object[] { args, Environment });
-                return (IExternGUIControl)Activator.CreateInstance(functions.GetType(name, true), BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance,
-                    null, new object[] { args, Environment }, null);
+                return (IExternGUIControl)Activator.CreateInstance(LoadPrivateFunctions().GetType(PrivateFunctionsAssembly + "." + function.Factory, true),
+                    BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance, null, new object[] { args, Environment }, null);
             }
             catch (TargetInvocationException e)
             {
                 throw e.InnerException;
             }
+        }
+
+        /// <summary>The public static Class.Method of the private functions, or null.</summary>
+        private MethodInfo FindMethod(string classMethod)
+        {
+            string name = PrivateFunctionsAssembly + "." + classMethod;
+            int dot = name.LastIndexOf('.');
+            return LoadPrivateFunctions().GetType(name.Substring(0, dot))?.GetMethod(name.Substring(dot + 1), BindingFlags.Public | BindingFlags.Static);
         }
 
         private Assembly LoadPrivateFunctions()
@@ -150,30 +175,263 @@ namespace JALDETO.DtmMainPrototypes
                 CFunctionArgument p = Store[name];
                 if (args[i].Value != p.Value)
                 {
-                    p.Value = args[i].Value;
+                    SetValue(p, args[i].Value);
                     p.ParameterFlags |= TParameterFlags.modified;
                 }
                 p.TreeItemFlags = args[i].TreeItemFlags;
+            }
+            Settle();
+            for (int i = 0; i < args.Length && i < function.Arguments.Count; i++)
+            {
+                string name = function.Arguments[i].Parameter;
+                if (name == "" || args[i] == null)
+                    continue;
+                CFunctionArgument p = Store[name];
                 CheckRange(p);
                 const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
                 args[i].ParameterFlags = (args[i].ParameterFlags & ~hostFlags) | (p.ParameterFlags & hostFlags);
             }
         }
 
-        /// <summary>The device's value of an item: it goes into the store and into every open function's argument of that item.</summary>
+        /// <summary>
+        /// The device's value of an item: it goes into the store and into every open function's
+        /// argument of that item; then the Read hooks of its parameters are called.
+        /// </summary>
         public void StoreDeviceValue(string item, string value)
         {
+            var read = new List<CFunctionArgument>();
             foreach (CFunctionArgument p in Store.Values)
                 if (p.CommunicationItem == item)
                 {
-                    p.Value = value;
+                    SetValue(p, value);
                     p.ParameterFlags &= ~TParameterFlags.modified;
                     CheckRange(p);
+                    read.Add(p);
                 }
             foreach (IFunctionArgument[] args in m_openArguments)
                 foreach (IFunctionArgument a in args)
                     if (a != null && a.CommunicationItem == item)
                         a.Value = value;
+            foreach (CFunctionArgument p in read)
+                foreach (CDtmHook hook in Hooks("Read", p.Name))
+                    CallHook(hook, null, null);
+            Settle();
+        }
+
+        /// <summary>
+        /// Before the functions' writes: whether each item may be sent, by the Write hooks of its
+        /// parameters and those of every item, in order, each seeing the values being written.
+        /// </summary>
+        public bool[] WriteAllowed(string[] items, string[] values)
+        {
+            var allowed = new bool[items.Length];
+            for (int i = 0; i < items.Length; i++)
+            {
+                allowed[i] = true;
+                foreach (CDtmHook hook in Description.Hooks)
+                    if (hook.Moment == "Write" && (hook.Parameter == "" || Store[hook.Parameter].CommunicationItem == items[i]) &&
+                        Equals(CallHook(hook, items, values), false))
+                    {
+                        allowed[i] = false;
+                        break;
+                    }
+            }
+            Settle();
+            return allowed;
+        }
+
+        /// <summary>
+        /// The frame goes online: with the connection set and CurrentAction ca_Connect, the Connect
+        /// hooks are called in order, each after the parameter it concerns was read from the device.
+        /// A hook that says no, or a read that fails, ends the connect offline.
+        /// </summary>
+        public void Connect(ICommunication communication)
+        {
+            Environment.CurrentAction = TCurrentAction.ca_Connect;
+            m_connecting = new Queue<CDtmHook>(Description.Hooks.FindAll(h => h.Moment == "Connect"));
+            m_connection = communication;
+            SetCommunication(communication);
+            communication.ReadAsyncEvent += OnConnectRead;
+            communication.ErrorAsyncEvent += OnConnectError;
+            ConnectStep();
+        }
+
+        public void Disconnect()
+        {
+            if (m_connecting != null)
+                EndConnect(false);
+            else
+                SetCommunication(null);
+        }
+
+        private void ConnectStep()
+        {
+            while (m_connecting.Count > 0)
+            {
+                CDtmHook hook = m_connecting.Peek();
+                if (hook.Parameter != "" && m_connectRead == null)
+                {
+                    m_connectRead = hook.Parameter;
+                    m_connection.readAsyncGroup(new[] { Store[hook.Parameter].CommunicationItem });
+                    return;
+                }
+                m_connectRead = null;
+                m_connecting.Dequeue();
+                bool refused = Equals(CallHook(hook, null, null), false);
+                Settle();
+                if (refused)
+                {
+                    EndConnect(false);
+                    return;
+                }
+            }
+            EndConnect(true);
+        }
+
+        private void OnConnectRead(IReadItemEventArgs e)
+        {
+            if (m_connectRead != null && e.Item == Store[m_connectRead].CommunicationItem)
+            {
+                Store[m_connectRead].ErrorMessage = e.ResponseCodeText;
+                ConnectStep();
+            }
+        }
+
+        private void OnConnectError(ICommunicationItemEventArgs e)
+        {
+            if (m_connectRead != null && e.Item == Store[m_connectRead].CommunicationItem)
+            {
+                Store[m_connectRead].ErrorMessage = e.ResponseCodeText;
+                Environment.ShowMessage(e.ResponseCodeText, m_connectRead, System.Windows.Forms.MessageBoxButtons.OK,
+                    System.Windows.Forms.MessageBoxIcon.Error, System.Windows.Forms.MessageBoxDefaultButton.Button1);
+                EndConnect(false);
+            }
+        }
+
+        private void EndConnect(bool online)
+        {
+            m_connection.ReadAsyncEvent -= OnConnectRead;
+            m_connection.ErrorAsyncEvent -= OnConnectError;
+            m_connecting = null;
+            m_connectRead = null;
+            Environment.CurrentAction = TCurrentAction.ca_None;
+            if (!online)
+                SetCommunication(null);
+        }
+
+        private List<CDtmHook> Hooks(string moment, string parameter)
+        {
+            return Description.Hooks.FindAll(h => h.Moment == moment && h.Parameter == parameter);
+        }
+
+        /// <summary>
+        /// Calls the hook with its arguments from the store (those of the given items holding the
+        /// values given) and takes back what it changed in them; returns what it returned.
+        /// </summary>
+        private object CallHook(CDtmHook hook, string[] items, string[] values)
+        {
+            IFunctionArgument[] args = NewArguments(hook);
+            var before = new string[args.Length];
+            var flags = new TTreeItemFlags[args.Length];
+            for (int i = 0; i < args.Length; i++)
+            {
+                int written = items == null || args[i].CommunicationItem == "" ? -1 : Array.IndexOf(items, args[i].CommunicationItem);
+                if (written >= 0)
+                    args[i].Value = values[written];
+                before[i] = args[i].Value;
+                flags[i] = args[i].TreeItemFlags;
+            }
+            object result;
+            try
+            {
+                result = FindMethod(hook.Factory).Invoke(null, new object[] { args, Environment });
+            }
+            catch (TargetInvocationException e)
+            {
+                throw e.InnerException;
+            }
+            for (int i = 0; i < args.Length; i++)
+            {
+                string name = hook.Arguments[i].Parameter;
+                if (name == "")
+                    continue;
+                if (args[i].Value != before[i])
+                    SetValue(Store[name], args[i].Value);
+                if (args[i].TreeItemFlags != flags[i])
+                {
+                    Store[name].TreeItemFlags = args[i].TreeItemFlags;
+                    m_touched.Add(name);
+                }
+            }
+            return result;
+        }
+
+        private void SetValue(CFunctionArgument p, string value)
+        {
+            if (p.Value == value)
+                return;
+            if (!m_before.ContainsKey(p.Name))
+                m_before.Add(p.Name, p.Value);
+            p.Value = value;
+            m_changes.Enqueue(p.Name);
+            m_touched.Add(p.Name);
+        }
+
+        /// <summary>
+        /// Calls the Change hooks of each changed parameter once (one that says no takes the change
+        /// back), computes the ranges, defaults and values of the description, and hands what
+        /// changed to the open functions.
+        /// </summary>
+        private void Settle()
+        {
+            var changed = new HashSet<string>();
+            while (m_changes.Count > 0)
+            {
+                string name = m_changes.Dequeue();
+                if (changed.Add(name))
+                    foreach (CDtmHook hook in Hooks("Change", name))
+                        if (Equals(CallHook(hook, null, null), false))
+                        {
+                            Store[name].Value = m_before[name];
+                            break;
+                        }
+            }
+            foreach (CDtmHook hook in Description.Hooks)
+            {
+                if (hook.Moment != "Range" && hook.Moment != "Default" && hook.Moment != "Value")
+                    continue;
+                var text = CallHook(hook, null, null) as string;
+                CFunctionArgument p = Store[hook.Parameter];
+                if (text == null || text == (hook.Moment == "Range" ? p.Range : hook.Moment == "Default" ? p.DefaultValue : p.Value))
+                    continue;
+                if (hook.Moment == "Range")
+                    p.Range = text;
+                else if (hook.Moment == "Default")
+                    p.DefaultValue = text;
+                else
+                    p.Value = text;
+                m_touched.Add(p.Name);
+            }
+            const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
+            foreach (string name in m_touched)
+            {
+                CFunctionArgument p = Store[name];
+                CheckRange(p);
+                foreach (IFunctionArgument[] args in m_openArguments)
+                    foreach (IFunctionArgument a in args)
+                    {
+                        var open = a as CFunctionArgument;
+                        if (open == null || open.Name != name)
+                            continue;
+                        open.Value = p.Value;
+                        open.Range = p.Range;
+                        open.DefaultValue = p.DefaultValue;
+                        open.TreeItemFlags = p.TreeItemFlags;
+                        open.ParameterFlags = (open.ParameterFlags & ~hostFlags) | (p.ParameterFlags & hostFlags);
+                    }
+            }
+            m_touched.Clear();
+            m_before.Clear();
         }
 
         /// <summary>The store's value of the device item, or null when no parameter has it.</summary>

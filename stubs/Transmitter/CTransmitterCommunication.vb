@@ -24,6 +24,7 @@ Namespace Transmitter
         Private m_Device As CTransmitter
         Private m_StoreValue As Action(Of String, String)
         Private m_StoredValue As Func(Of String, String)
+        Private m_WriteAllowed As Func(Of String(), String(), Boolean())
         Private m_Marshal As Control
         Private m_InvokeControl As Control
         Private m_Generation As Integer
@@ -32,12 +33,15 @@ Namespace Transmitter
         ''' <summary>
         ''' a_storeValue(item, value) stores a value read in the host's parameter store and its bound
         ''' arguments; a_storedValue(item), where given, gives the stored value of an item for
-        ''' writeCompleteDeviceAsync.
+        ''' writeCompleteDeviceAsync; a_writeAllowed(items, values), where given, tells before each
+        ''' writeAsyncGroup which of its items may be sent.
         ''' </summary>
-        Public Sub New(ByVal a_device As CTransmitter, ByVal a_storeValue As Action(Of String, String), Optional ByVal a_storedValue As Func(Of String, String) = Nothing)
+        Public Sub New(ByVal a_device As CTransmitter, ByVal a_storeValue As Action(Of String, String), Optional ByVal a_storedValue As Func(Of String, String) = Nothing,
+                       Optional ByVal a_writeAllowed As Func(Of String(), String(), Boolean()) = Nothing)
             m_Device = a_device
             m_StoreValue = a_storeValue
             m_StoredValue = a_storedValue
+            m_WriteAllowed = a_writeAllowed
             m_Marshal = New Control()
             ' The handle ties the answers to this thread.
             Dim l_Handle As IntPtr = m_Marshal.Handle
@@ -88,14 +92,20 @@ Namespace Transmitter
                  End Sub)
         End Sub
 
+        ''' <summary>An item the host refuses is not sent: it is answered as the device answers a write it refuses (write protected).</summary>
         Public Sub writeAsyncGroup(ByVal a_items() As String, ByVal a_values() As String) Implements ICommunication.writeAsyncGroup
             Dim l_Items As String() = CType(a_items.Clone(), String())
             Dim l_Values As String() = CType(a_values.Clone(), String())
+            Dim l_Allowed As Boolean() = If(m_WriteAllowed Is Nothing, Nothing, m_WriteAllowed(l_Items, l_Values))
             Post(Sub(a_Generation As Integer)
-                     Dim l_Rc As Byte() = m_Device.Write(l_Items, l_Values)
+                     Dim l_Sent As New List(Of Integer)
+                     For i As Integer = 0 To l_Items.Length - 1
+                         If l_Allowed Is Nothing OrElse l_Allowed(i) Then l_Sent.Add(i)
+                     Next
+                     Dim l_Rc As Byte() = m_Device.Write(l_Sent.ConvertAll(Function(i) l_Items(i)).ToArray(), l_Sent.ConvertAll(Function(i) l_Values(i)).ToArray())
                      For i As Integer = 0 To l_Items.Length - 1
                          If a_Generation <> Generation() Then Return
-                         Answer(l_Items(i), l_Values(i), l_Rc(i), True)
+                         Answer(l_Items(i), l_Values(i), If(l_Sent.Contains(i), l_Rc(l_Sent.IndexOf(i)), CTransmitter.RC_WRITE_PROTECTED), True)
                      Next
                  End Sub)
         End Sub
