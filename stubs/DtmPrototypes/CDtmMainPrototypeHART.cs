@@ -163,7 +163,8 @@ namespace JALDETO.DtmMainPrototypes
 
         /// <summary>
         /// Takes the values of a function's bound arguments into the store: a changed value is
-        /// flagged modified, a value out of its range invalid; the arguments get the store's flags.
+        /// flagged modified (and its Change hooks are called), a value out of its range invalid;
+        /// the arguments get the store's flags.
         /// </summary>
         public void StoreArguments(CDtmFunction function, IFunctionArgument[] args)
         {
