@@ -83,6 +83,7 @@ Public Class DtmHookTests
             Assert.Equal({Text(s, "msg_DeviceConfigNotRead"), Text(s, "msg_DeviceConfigNotRead")}, s.Messages)
             Assert.Equal("DATA_READ", s.Stored("Device data read"))
             Assert.Equal("1", s.Stored("Write protection mode"))
+            Assert.Equal(TTreeItemFlags.ITF_VISIBLE Or TTreeItemFlags.ITF_EDITABLE, s.Frame.Dtm.Store("Device parameters").TreeItemFlags)
 
             ' Write protection set at the device refuses the connect; set through this DTM, it does not.
             s.Frame.Disconnect()

@@ -27,7 +27,10 @@ Friend Class DtmSession
         m_Timer.Start()
         ' As a DTM that has read its device before: connecting asks no read-once question.
         Frame.Dtm.Store("Device data read").Value = "DATA_READ"
-        If a_Online Then Frame.Connect()
+        If a_Online Then
+            Frame.Connect()
+            WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+        End If
     End Sub
 
     Public ReadOnly Property Device As CTransmitter
