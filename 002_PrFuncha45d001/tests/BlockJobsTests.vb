@@ -21,6 +21,7 @@ Public Class BlockJobsTests
             Assert.EndsWith(" °C", CStr(records.FG.Rows(1)(6)))
             Assert.StartsWith("1000", s.Stored("Error log data"))
 
+            s.Answers.Enqueue(DialogResult.Yes)                            ' the DTM asks before the device is reset
             records.btnClearErrors.PerformClick()
             s.WaitUntil(Function() s.Messages.Contains(records.Translator.GetEntry("msg_ErrorDeletingSuccess")))
             records.btnUpdate.PerformClick()
@@ -119,6 +120,7 @@ Public Class BlockJobsTests
             Next
             s.WaitUntil(Function() s.Messages.Contains(change.Translator.GetEntry("msg_NewPasswordAccepted")))
             records = CType(s.Open("Error records"), CErrorRecords)
+            s.Answers.Enqueue(DialogResult.Yes)
             records.btnClearErrors.PerformClick()
             Dim l_Refused As String = records.Translator.GetEntry("msg_ErrorDeletingFailed") & vbCrLf & "Response code - 16"
             s.WaitUntil(Function() s.Messages.Contains(l_Refused))

@@ -10,6 +10,7 @@ Public Class DisplayPanelTests
             Dim panel As CDiagnostic = CType(s.Open("Diagnostic values"), CDiagnostic)
             Dim dtmMenu As ToolStripMenuItem = CType(s.Frame.MainMenuStrip.Items(0), ToolStripMenuItem)
             dtmMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Connect").PerformClick()
+            s.WaitUntil(Function() s.Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
             Dim answered As Dictionary(Of String, String) = DeviceAnswers(s)
 
             panel.btnUpdate.PerformClick()

@@ -25,7 +25,12 @@ Friend Class DtmSession
         Frame.Dtm.Environment.MessageAnswer = Function(text, caption, buttons, icon, defaultButton) Answer(text)
         AddHandler m_Timer.Tick, AddressOf AnswerMessageBoxes
         m_Timer.Start()
-        If a_Online Then Frame.Connect()
+        ' As a DTM that has read its device before: connecting asks no read-once question.
+        Frame.Dtm.Store("Device data read").Value = "DATA_READ"
+        If a_Online Then
+            Frame.Connect()
+            WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+        End If
     End Sub
 
     Public ReadOnly Property Device As CTransmitter
@@ -47,7 +52,7 @@ Friend Class DtmSession
     Public Sub WaitUntil(ByVal a_Condition As Func(Of Boolean), Optional ByVal a_TimeoutMs As Integer = 20000)
         Dim l_Clock As Stopwatch = Stopwatch.StartNew()
         Do Until a_Condition()
-            Assert.True(l_Clock.ElapsedMilliseconds < a_TimeoutMs, "timed out waiting")
+            Assert.True(l_Clock.ElapsedMilliseconds < a_TimeoutMs, "timed out waiting; messages: " & String.Join(" | ", Messages))
             Application.DoEvents()
             Threading.Thread.Sleep(5)
         Loop
