@@ -21,7 +21,7 @@ namespace JALDETO.DtmMainPrototypes
 
         private readonly List<IFunctionArgument[]> m_openArguments = new List<IFunctionArgument[]>();
 
-        // The store's parameters changed since the last Settle: their values before, the ones whose
+        // The store's parameters changed since the last Settle: the ones whose
         // Change hooks are still to run, and all whose state goes out to the open functions.
         private readonly Queue<string> m_changes = new Queue<string>();
         private readonly HashSet<string> m_touched = new HashSet<string>();
