@@ -145,7 +145,7 @@ Class CHBT_2
                 TEMP2 = 2
                 TEMP3 = 8
             Case 32
-                TEMP1 = 9
+                TEMP1 = 4
                 TEMP2 = 3
                 TEMP3 = 9
             Case 64

@@ -196,40 +196,17 @@ Public Class CLvlDistTrend
 
     Protected Overridable Sub CreateTrendStructure()
 
-        ' Two trends, level and distance. With Count = 0 the arrays are created empty.
+        ' Two trends, level and distance, created empty. UpdateControl appends the container's
+        ' samples converted into the display unit and sets the axis range.
         ReDim m_Trends.Trends(1)
-        ReDim m_Trends.TimeStamps(m_TrendContainer.Count - 1)
+        ReDim m_Trends.TimeStamps(-1)
         m_Trends.Trends(0).Name = "Level"
         m_Trends.Trends(0).Color = Drawing.Color.Blue
-        ReDim m_Trends.Trends(0).Values(m_TrendContainer.Count - 1)
+        ReDim m_Trends.Trends(0).Values(-1)
         m_Trends.Trends(1).Name = "Distance"
         m_Trends.Trends(1).Color = Drawing.Color.Red
-        ReDim m_Trends.Trends(1).Values(m_TrendContainer.Count - 1)
-        Dim l_Date As Date
-        l_Date = Nothing
-        Dim l_Data As CDeviceTrendStructures.SNumericalData
-        Dim i As Integer
-        For i = 0 To m_TrendContainer.Count - 1
-            l_Data = m_TrendContainer.GetNumericalData(i)
-            ' Values are stored as delivered without unit conversion. UpdateControl converts only
-            ' the samples it appends.
-            m_Trends.Trends(0).Values(i) = l_Data.valLevel
-            m_Trends.Trends(1).Values(i) = l_Data.valDistance
-            m_Trends.TimeStamps(i) = m_TrendContainer.GetTimeStamp(i)
-        Next i
-        If m_Trends.Trends(0).Values.Length = 0 Then
-            m_Trends.YMin = 0
-            m_Trends.YMax = 10
-        Else
-            m_Trends.YMin = GetMinYValue()
-            ' A maximum of 0 or less falls back to 10 to keep a usable axis range.
-            If GetMaxYValue() > 0 Then
-                m_Trends.YMax = GetMaxYValue()
-            Else
-                m_Trends.YMax = 10
-            End If
-
-        End If
+        ReDim m_Trends.Trends(1).Values(-1)
+        UpdateControl()
 
     End Sub
 

@@ -673,7 +673,7 @@ Friend Class CRecordsDataBlock
             GetDataFromArr(.fSNR, Buf, 124)
             GetDataFromArr(.fSpectraLinesScale, Buf, 128)
             GetDataFromArr(.TimeStampLastSuccessfulMeasure, Buf, 132)
-            GetDataFromArr(.OperationRequestStatus, Buf, 136)
+            GetDataFromArr(.OperationStatusSensor, Buf, 136)
         End With
 
         Return True

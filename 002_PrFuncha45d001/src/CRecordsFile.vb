@@ -1075,8 +1075,8 @@ Friend Class CRecordsFile
                 ' Called with Nothing, this only shows the error for m_BasicFileName and returns
                 ' False. StartRecording relies on this to refuse appending to a broken chain.
                 If IsNothing(a_FileInfo) Then
-                    a_env.ShowMessage("RecFile_Caption", _
-                                      .GetEntry("RecFile_FileIsIncorrect") & vbCrLf & m_BasicFileName, _
+                    a_env.ShowMessage(.GetEntry("RecFile_FileIsIncorrect") & vbCrLf & m_BasicFileName, _
+                                      .GetEntry("RecFile_Caption"), _
                                       MessageBoxButtons.OK, _
                                       MessageBoxIcon.Error, _
                                       MessageBoxDefaultButton.Button1)
@@ -1659,8 +1659,8 @@ Friend Class CRecordsFile
         End With
     End Sub
     ''' <summary>
-    ''' Short counters sit at even offsets from 0, and the 18-character end text fills bytes 8 to 25
-    ''' (8 + 18 = 26). Exceptions are discarded.
+    ''' The five Short counters sit at even offsets from 0 in T_HEADER_RecDataSection order, and the
+    ''' end text fills the remaining bytes 10 to 25 (10 + 16 = 26). Exceptions are discarded.
     ''' </summary>
     Private Sub FileHeader_UpdateHeaderCounters()
         With New CRecordsDataBlock()
@@ -1669,9 +1669,9 @@ Friend Class CRecordsFile
                 .SetDataToArray(m_HeaderCounters, 0, m_HeaderSection.Counters.ConfigDataBlockNum)
                 .SetDataToArray(m_HeaderCounters, 2, m_HeaderSection.Counters.ConversionDataBlockNum)
                 .SetDataToArray(m_HeaderCounters, 4, m_HeaderSection.Counters.EmptySpectrumDataBlockNum)
-                .SetDataToArray(m_HeaderCounters, 4, m_HeaderSection.Counters.AnalysisDataBlockNum)
-                .SetDataToArray(m_HeaderCounters, 6, m_HeaderSection.Counters.CommentDataBlockNum)
-                .SetDataToArray(m_HeaderCounters, 8, "Header Section End", 18)
+                .SetDataToArray(m_HeaderCounters, 6, m_HeaderSection.Counters.AnalysisDataBlockNum)
+                .SetDataToArray(m_HeaderCounters, 8, m_HeaderSection.Counters.CommentDataBlockNum)
+                .SetDataToArray(m_HeaderCounters, 10, "Header Section End", 16)
             Catch ex As Exception
 
             End Try

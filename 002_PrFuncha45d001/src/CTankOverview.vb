@@ -602,7 +602,7 @@ Public Class CTankOverview
   Private Sub C1Chart1_DrawDataSeries(ByVal sender As Object, ByVal e As C1.Win.C1Chart.DrawDataSeriesEventArgs) Handles C1Chart1.DrawDataSeries
     ' DrawDataSeries fires for every series. The flag keeps the tank diagram to one recalculation
     ' until C1Chart1_ChartChanged clears it again.
-    If Not m_TrendContainer Is Nothing AndAlso TankViewUpdated = False Then
+    If Not m_TrendContainer Is Nothing AndAlso m_TrendContainer.Count > 0 AndAlso TankViewUpdated = False Then
 
       TankViewUpdated = True
       Me.TankDiagram1.Visible = True

@@ -8,7 +8,8 @@ Imports Transmitter
 ''' simulated transmitter unless asked otherwise. Functions open through the DTM's function menu.
 ''' Every message the functions show, through the environment or as a message box, is recorded and
 ''' answered with the next of Answers (OK when none is left). A file dialog gets the next of FileNames,
-''' or is cancelled when none is left.
+''' or is cancelled when none is left. An exception that the program leaves to the message loop is
+''' recorded in Errors.
 ''' </summary>
 Friend Class DtmSession
     Implements IDisposable
@@ -17,6 +18,7 @@ Friend Class DtmSession
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Queue(Of DialogResult)
     Public ReadOnly FileNames As New Queue(Of String)
+    Public ReadOnly Errors As New List(Of Exception)
     Private ReadOnly m_Timer As New Timer With {.Interval = 50}
 
     Public Sub New(Optional ByVal a_Online As Boolean = True)
@@ -24,6 +26,7 @@ Friend Class DtmSession
         Frame.Show()
         Frame.Dtm.Environment.MessageAnswer = Function(text, caption, buttons, icon, defaultButton) Answer(text)
         AddHandler m_Timer.Tick, AddressOf AnswerMessageBoxes
+        AddHandler Application.ThreadException, AddressOf RecordError
         m_Timer.Start()
         If a_Online Then Frame.Connect()
     End Sub
@@ -69,6 +72,15 @@ Friend Class DtmSession
         Return Nothing
     End Function
 
+    ''' <summary>Clicks a control that has no PerformClick, such as a label used as a button.</summary>
+    Public Shared Sub Click(ByVal a_Control As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a_Control, New Object() {EventArgs.Empty})
+    End Sub
+
+    Private Sub RecordError(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        Errors.Add(e.Exception)
+    End Sub
+
     Private Function Answer(ByVal a_Text As String) As DialogResult
         Messages.Add(a_Text)
         If Answers.Count > 0 Then Return Answers.Dequeue()
@@ -98,6 +110,7 @@ Friend Class DtmSession
 
     Public Sub Dispose() Implements IDisposable.Dispose
         m_Timer.Dispose()
+        RemoveHandler Application.ThreadException, AddressOf RecordError
         Frame.GuiControl.CloseFunction()
         Frame.Dispose()
     End Sub

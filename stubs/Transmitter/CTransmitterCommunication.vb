@@ -1,6 +1,7 @@
 ' Stand-in for the DTM framework's device connection: the ICommunication the framework hands the
 ' private functions while the frame is online, here talking to the simulated transmitter.
 Imports System.Threading
+Imports System.Threading.Tasks
 Imports IKS.DTM.PrivateFunctions
 
 Namespace Transmitter
@@ -20,6 +21,8 @@ Namespace Transmitter
 
         ''' <summary>Items of a complete upload or download per step; the progress is reported after each.</summary>
         Private Const ITEMS_PER_STEP As Integer = 10
+        ''' <summary>Milliseconds from a request (or the previous answer) to its answer.</summary>
+        Private Const TURNAROUND_MS As Integer = 5
 
         Private m_Device As CTransmitter
         Private m_StoreValue As Action(Of String, String)
@@ -28,6 +31,8 @@ Namespace Transmitter
         Private m_InvokeControl As Control
         Private m_Generation As Integer
         Private m_Open As Boolean
+        Private m_Lock As New Object
+        Private m_Pending As Task = Task.FromResult(0)
 
         ''' <summary>
         ''' a_storeValue(item, value) stores a value read in the host's parameter store and its bound
@@ -151,14 +156,24 @@ Namespace Transmitter
             End If
         End Sub
 
-        ''' <summary>Queues a_Answer to the answering thread; it gets the generation it was asked in.</summary>
+        ''' <summary>
+        ''' Queues a_Answer to the answering thread after the link's turnaround time, in the order asked;
+        ''' it gets the generation it was asked in. The pause between answers lets the answering thread
+        ''' paint, run its timers and take input while a function keeps the device busy.
+        ''' </summary>
         Private Sub Post(ByVal a_Answer As Action(Of Integer))
             Dim l_Generation As Integer = Generation()
-            Dim l_Target As Control = m_InvokeControl
-            If l_Target Is Nothing OrElse l_Target.IsDisposed OrElse Not l_Target.IsHandleCreated Then l_Target = m_Marshal
-            l_Target.BeginInvoke(New MethodInvoker(Sub()
-                                                       If l_Generation = Generation() Then a_Answer(l_Generation)
-                                                   End Sub))
+            SyncLock m_Lock
+                m_Pending = m_Pending.ContinueWith(
+                    Sub(a_Previous As Task)
+                        Thread.Sleep(TURNAROUND_MS)
+                        Dim l_Target As Control = m_InvokeControl
+                        If l_Target Is Nothing OrElse l_Target.IsDisposed OrElse Not l_Target.IsHandleCreated Then l_Target = m_Marshal
+                        l_Target.BeginInvoke(New MethodInvoker(Sub()
+                                                                   If l_Generation = Generation() Then a_Answer(l_Generation)
+                                                               End Sub))
+                    End Sub)
+            End SyncLock
         End Sub
 
         Private Function Generation() As Integer
