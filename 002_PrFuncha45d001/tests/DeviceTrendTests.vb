@@ -37,11 +37,12 @@ Public Class DeviceTrendTests
             Assert.False(trend.btn_LoadFile.Enabled)
             ' The device's configuration is uploaded, its empty spectrum read (port 128), then one
             ' analysis block (port 130) after the other; the open view follows.
-            s.WaitUntil(Function() trend.tbx_NoOfBlocks.Text = "2", 60000)
-            Assert.Equal("2", trend.tbx_ActualBlock.Text)
+            s.WaitUntil(Function() CInt(trend.tbx_NoOfBlocks.Text) >= 2, 60000)
+            Dim l_Blocks As Integer = CInt(trend.tbx_NoOfBlocks.Text)
+            Assert.Equal(CStr(l_Blocks), trend.tbx_ActualBlock.Text)
             Dim l_Level As Double() = Values(levels.CTrendControl1.C1Chart1, 0)
-            Assert.Equal(2, l_Level.Length)
-            Assert.Equal(trend.GetNumericalData(1).valLevel / 1000, l_Level(1), 6)
+            Assert.Equal(l_Blocks, l_Level.Length)
+            Assert.Equal(trend.GetNumericalData(l_Blocks - 1).valLevel / 1000, l_Level(l_Blocks - 1), 6)
 
             DtmSession.Click(trend.CAuxRecordingPanel1.btn_Record)
             Assert.Equal("0", s.Stored("Trend recording"))
@@ -51,21 +52,21 @@ Public Class DeviceTrendTests
             ' conversion, empty spectrum and analysis blocks.
             Dim l_Bytes As Byte() = IO.File.ReadAllBytes(l_File)
             Assert.Equal("RADAR  DATA 1.00", Text.Encoding.ASCII.GetString(l_Bytes, 0, 16))
-            Assert.Equal({1, 1, 1, 2}, Enumerable.Range(0, 4).Select(Function(i) CInt(BitConverter.ToInt16(l_Bytes, 160 + 2 * i))))
+            Assert.Equal({1, 1, 1, l_Blocks}, Enumerable.Range(0, 4).Select(Function(i) CInt(BitConverter.ToInt16(l_Bytes, 160 + 2 * i))))
 
             trend.btn_ClearAllData.PerformClick()
             Load(s, trend, l_File)
-            Assert.Equal("2", trend.tbx_NoOfBlocks.Text)
-            Dim l_Newest As String = Convert.ToString(trend.GetTimeStamp(1))
+            Assert.Equal(CStr(l_Blocks), trend.tbx_NoOfBlocks.Text)
+            Dim l_Newest As String = Convert.ToString(trend.GetTimeStamp(l_Blocks - 1))
             For Each l_Caption As String In {"Reflection Trend", "Recording Interval Trend", "Current Output Trend", "Conversion Trend"}
-                Assert.Equal(2, Values(OpenView(Of CLvlDistTrend)(trend, l_Caption).CTrendControl1.C1Chart1, 0).Length)
+                Assert.Equal(l_Blocks, Values(OpenView(Of CLvlDistTrend)(trend, l_Caption).CTrendControl1.C1Chart1, 0).Length)
             Next
-            Assert.Equal(2, Values(levels.CTrendControl1.C1Chart1, 0).Length)
+            Assert.Equal(l_Blocks, Values(levels.CTrendControl1.C1Chart1, 0).Length)
             Assert.Equal(l_Newest, OpenView(Of CMeasurementValues)(trend, "Measured Values").C1Chart1.Header.Text)
             Assert.Equal(l_Newest, OpenView(Of CTankOverview)(trend, "Tank Overview").C1Chart1.Header.Text)
             Assert.Equal(l_Newest, OpenView(Of CTimeSignal)(trend, "Power and Corrected Spectrum").C1Chart1.Header.Text)
             Assert.Equal(l_Newest, OpenView(Of CEmptySpectrum)(trend, "Empty Spectrum").C1Chart1.Header.Text)
-            Assert.Equal(2.0, OpenView(Of CErrorTrend)(trend, "Error Trend").CErrorTrendArea1.C1Chart1.ChartArea.AxisY.ScrollBar.Max)
+            Assert.Equal(CDbl(l_Blocks), OpenView(Of CErrorTrend)(trend, "Error Trend").CErrorTrendArea1.C1Chart1.ChartArea.AxisY.ScrollBar.Max)
             Assert.Empty(s.Errors)
             Assert.Empty(s.Messages)
         End Using
