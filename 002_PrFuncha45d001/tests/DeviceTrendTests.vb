@@ -42,7 +42,7 @@ Public Class DeviceTrendTests
             Assert.Equal(CStr(l_Blocks), trend.tbx_ActualBlock.Text)
             Dim l_Level As Double() = Values(levels.CTrendControl1.C1Chart1, 0)
             Assert.Equal(l_Blocks, l_Level.Length)
-            Assert.Equal(trend.GetNumericalData(l_Blocks - 1).valLevel / 1000, l_Level(l_Blocks - 1), 6)
+            Assert.Equal(CDbl(trend.GetNumericalData(l_Blocks - 1).valLevel) / 1000, l_Level(l_Blocks - 1), 9)
 
             DtmSession.Click(trend.CAuxRecordingPanel1.btn_Record)
             Assert.Equal("0", s.Stored("Trend recording"))
