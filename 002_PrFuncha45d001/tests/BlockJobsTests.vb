@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Linq
 Imports System.Reflection
-Imports JALDETO.GUI.Controls
 
 ''' <summary>
 ''' The functions that move data blocks with the device (HART block transfer) and files: error records,
@@ -86,9 +85,9 @@ Public Class BlockJobsTests
                 wizard.cbConfigData.Checked = True
                 wizard.cbConversionData.Checked = True
                 wizard.cbEmptySpectrum.Checked = True
-                Click(wizard, "Next")
+                DtmSession.Button(wizard, "Next").PerformClick()
                 Assert.Equal("round trip", wizard.txtFileComment.Text.Trim())
-                Click(wizard, "Next")
+                DtmSession.Button(wizard, "Next").PerformClick()
 
                 For Each l_Value In values
                     Assert.True(SameValue(l_Value.Value, s.Stored(l_Value.Key)), l_Value.Key & ": " & l_Value.Value & " <> " & s.Stored(l_Value.Key))
@@ -142,18 +141,18 @@ Public Class BlockJobsTests
                 Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
                 Assert.False(wizard.cbServiceData.Enabled OrElse wizard.cbCalibData.Enabled)
                 Assert.True(wizard.txtEnterPassword.Visible)
-                Click(wizard, "Next")
+                DtmSession.Button(wizard, "Next").PerformClick()
                 Assert.Equal(wizard.Translator.GetEntry("ExpImp_PleaseSelectData"), s.Messages.Last())
                 Assert.True(wizard.pnl_Step1.Visible)
 
                 wizard.cbConfigData.Checked = True
-                Click(wizard, "Next")
-                Click(wizard, "Back")
+                DtmSession.Button(wizard, "Next").PerformClick()
+                DtmSession.Button(wizard, "Back").PerformClick()
                 Assert.True(wizard.pnl_Step1.Visible)
                 wizard.cbConfigData.Checked = False
                 wizard.cbConversionData.Checked = True
-                Click(wizard, "Next")
-                Click(wizard, "Next")
+                DtmSession.Button(wizard, "Next").PerformClick()
+                DtmSession.Button(wizard, "Next").PerformClick()
 
                 Assert.Equal(level, s.Stored("L_1"))
                 Assert.Equal("21.5", s.Stored("Tank height"))
@@ -192,10 +191,10 @@ Public Class BlockJobsTests
         wizard.rbActionExport.Checked = True
         wizard.cbxExportES.Checked = True
         s.FileNames.Enqueue(a_File)
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         s.WaitUntil(Function() wizard.pnl_Step2.Visible)
         wizard.txtFileComment.Text = a_Comment
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         Assert.True(File.Exists(a_File))
         Assert.Equal(0, wizard.State)
     End Sub
@@ -204,14 +203,10 @@ Public Class BlockJobsTests
     Private Shared Function StartImport(ByVal s As DtmSession, ByVal a_File As String) As CExportImport_3
         Dim wizard As CExportImport_3 = CType(s.Open("Configuration export and import"), CExportImport_3)
         s.FileNames.Enqueue(a_File)
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         Assert.True(wizard.pnl_Step1.Visible)
         Return wizard
     End Function
-
-    Private Shared Sub Click(ByVal a_Wizard As CExportImport_3, ByVal a_Tag As String)
-        DtmSession.Find(Of CJaldetoButton)(a_Wizard, Function(b) CStr(b.Tag) = a_Tag).PerformClick()
-    End Sub
 
     ''' <summary>The store's values of the parameters the configuration and conversion parts of a file hold.</summary>
     Private Shared Function ConfigurationValues(ByVal s As DtmSession) As Dictionary(Of String, String)

@@ -144,7 +144,7 @@ Public Class DtmHookTests
         Using s As New DtmSession(False)
             s.Frame.Dtm.Store("Blocking distance").Value = "2"
             Dim opened As IExternGUIControl = s.Open("Installation setup")
-            Dim nextButton = DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next")
+            Dim nextButton = DtmSession.Button(opened, "Next")
             nextButton.PerformClick()
             Dim height = Function() DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1)
 
@@ -209,8 +209,8 @@ Public Class DtmHookTests
             ' A table of one point offers no conversion output functions.
             Assert.Equal("1,2,5", s.Frame.Dtm.Store("Output function").Range)
             opened = s.Open("Installation setup")
-            DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next").PerformClick()
-            DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next").PerformClick()
+            DtmSession.Button(opened, "Next").PerformClick()
+            DtmSession.Button(opened, "Next").PerformClick()
             Assert.Equal(3, DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 3).ComboBox1.Items.Count)
         End Using
     End Sub

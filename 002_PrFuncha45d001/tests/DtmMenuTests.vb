@@ -24,7 +24,7 @@ Public Class DtmMenuTests
     Public Sub StoresAChangedValueAndFlagsOneOutOfItsRange()
         Using s As New DtmSession(False)
             Dim opened As IExternGUIControl = s.Open("Installation setup")
-            DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next").PerformClick()
+            DtmSession.Button(opened, "Next").PerformClick()
             Dim height As CParameter = DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1)
 
             height.TextBox1.Text = "12"

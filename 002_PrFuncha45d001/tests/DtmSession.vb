@@ -77,6 +77,11 @@ Friend Class DtmSession
         Return Nothing
     End Function
 
+    ''' <summary>The function's navigation button tagged Back, Next or Cancel (a wizard's or the export and import's).</summary>
+    Public Shared Function Button(ByVal a_Function As IExternGUIControl, ByVal a_Tag As String) As JALDETO.GUI.Controls.CJaldetoButton
+        Return Find(Of JALDETO.GUI.Controls.CJaldetoButton)(a_Function.ExternControl, Function(b) CStr(b.Tag) = a_Tag)
+    End Function
+
     ''' <summary>Clicks a control as the mouse does, also one without PerformClick (a label).</summary>
     Public Shared Sub Click(ByVal a_Control As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a_Control, New Object() {EventArgs.Empty})

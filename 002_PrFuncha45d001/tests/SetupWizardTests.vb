@@ -1,20 +1,13 @@
-Imports JALDETO.GUI.Controls
-
 ''' <summary>
 ''' The setup wizards as the DTM opens them from its menu, online with the simulated transmitter:
 ''' each from its first page to its result, then the rules they rest on.
 ''' </summary>
 Public Class SetupWizardTests
 
-    ''' <summary>The wizard's navigation button tagged Back, Next or Cancel.</summary>
-    Private Shared Function Button(ByVal a_Wizard As IExternGUIControl, ByVal a_Tag As String) As CJaldetoButton
-        Return DtmSession.Find(Of CJaldetoButton)(a_Wizard.ExternControl, Function(b) CStr(b.Tag) = a_Tag)
-    End Function
-
     ''' <summary>Clicks the wizard's navigation button tagged Back, Next or Cancel.</summary>
     Private Shared Sub Press(ByVal a_Wizard As IExternGUIControl, ByVal a_Tag As String)
-        Assert.True(Button(a_Wizard, a_Tag).Enabled, a_Tag & " is disabled")
-        Button(a_Wizard, a_Tag).PerformClick()
+        Assert.True(DtmSession.Button(a_Wizard, a_Tag).Enabled, a_Tag & " is disabled")
+        DtmSession.Button(a_Wizard, a_Tag).PerformClick()
     End Sub
 
     ''' <summary>The wizard's parameter row of an argument that is shown now.</summary>
@@ -126,7 +119,7 @@ Public Class SetupWizardTests
             s.WaitUntil(Function() w.ctlSpectrumDisplay.Visible)
             Press(w, "Next")
 
-            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not Button(w, "Next").Enabled)
+            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not DtmSession.Button(w, "Next").Enabled)
             Assert.Equal("1", s.Stored("Empty spectrum"))
             Assert.NotEqual("", s.Stored("Last upload time"))
             Assert.Equal("3", DeviceValue(s, "Var.SpectrumType"))
@@ -234,7 +227,7 @@ Public Class SetupWizardTests
             Assert.Equal({"12", "2"}, {s.Stored("Tank height"), s.Stored("Output function")})
             Assert.Equal({"Success", "Success", "NotImplemented", "Success"}, Results(w))
             Press(w, "Next")
-            Assert.False(Button(w, "Next").Enabled)
+            Assert.False(DtmSession.Button(w, "Next").Enabled)
         End Using
     End Sub
 
@@ -275,7 +268,7 @@ Public Class SetupWizardTests
             Choose(Row(w, 3), "2")
             Press(w, "Cancel")
             Assert.Equal({"10", "1"}, {s.Stored("Tank height"), s.Stored("Output function")})
-            Assert.True(Button(w, "Next").Enabled AndAlso Row(w, 3) Is Nothing)
+            Assert.True(DtmSession.Button(w, "Next").Enabled AndAlso Row(w, 3) Is Nothing)
 
             w = s.Open("Current output setup")
             Press(w, "Next")
@@ -404,7 +397,7 @@ Public Class SetupWizardTests
             Press(w, "Next")
             Assert.Equal(CType(w, CMethodInstallationSetup).Translator.GetEntry("msg_DataStoredInDBOnly"), s.Messages(2))
             Assert.Equal("12", s.Stored("Tank height"))
-            Assert.False(Button(w, "Next").Enabled)
+            Assert.False(DtmSession.Button(w, "Next").Enabled)
         End Using
     End Sub
 
