@@ -7,10 +7,6 @@ Public Class CalibrationPointTests
         Return l_Value
     End Function
 
-    Private Shared Function ValueRow(ByVal a_Panel As CCalibrationPoint) As CParameter
-        Return DtmSession.Find(Of CParameter)(a_Panel, Function(p) p.ArgIndex = 2)
-    End Function
-
     <Fact>
     Public Sub SavesTheMeasuredValueWhileTheOutputIsFixedAt4mA()
         Using s As New DtmSession()
@@ -19,7 +15,7 @@ Public Class CalibrationPointTests
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
             Assert.Equal("4", DeviceValue(s, "Cmd2.LoopCurrent"))
 
-            ValueRow(panel).TextBox1.Text = "4.05"
+            DtmSession.Row(panel, 2).TextBox1.Text = "4.05"
             panel.btnStoreValue.PerformClick()
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
             Assert.Equal("4.05", DeviceValue(s, "Cmd45.MeasuredCurrent"))
@@ -36,7 +32,7 @@ Public Class CalibrationPointTests
         Using s As New DtmSession()
             Dim panel As CCalibrationPoint = CType(s.Open("Calibration point 20 mA"), CCalibrationPoint)
             Assert.Equal({True, False, False}, {panel.btnSetCalMode.Enabled, panel.btnStoreValue.Enabled, panel.btnExitCal.Enabled})
-            Assert.False(ValueRow(panel).Visible)
+            Assert.False(DtmSession.Row(panel, 2).Visible)
 
             ' The device refuses the fixed current while it is write protected: the panel stays at its start.
             s.Device.Write({"Var.WriteProtection"}, {"1"})
@@ -50,10 +46,10 @@ Public Class CalibrationPointTests
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
             Assert.Equal("20", DeviceValue(s, "Cmd40.FixedCurrent"))
             Assert.Equal({False, True, True}, {panel.btnSetCalMode.Enabled, panel.btnStoreValue.Enabled, panel.btnExitCal.Enabled})
-            Assert.True(ValueRow(panel).Visible)
+            Assert.True(DtmSession.Row(panel, 2).Visible)
 
             ' A value outside the parameter's range is flagged invalid by the DTM and not saved.
-            ValueRow(panel).TextBox1.Text = "21"
+            DtmSession.Row(panel, 2).TextBox1.Text = "21"
             panel.btnStoreValue.PerformClick()
             Assert.Equal(panel.Translator.GetEntry("msg_ParameterIsInvalid"), s.Messages(1))
             Assert.Equal("20", DeviceValue(s, "Cmd46.MeasuredCurrent"))
@@ -63,7 +59,7 @@ Public Class CalibrationPointTests
             Assert.False(s.Frame.GuiControl.CloseFunction())
             Assert.Equal(panel.Translator.GetEntry("msg_CurrentCalibrationInProgress"), s.Messages(2))
 
-            ValueRow(panel).TextBox1.Text = "19.95"
+            DtmSession.Row(panel, 2).TextBox1.Text = "19.95"
             panel.btnStoreValue.PerformClick()
             s.WaitUntil(Function() panel.btnExitCal.Enabled)
             Assert.Equal("19.95", DeviceValue(s, "Cmd46.MeasuredCurrent"))

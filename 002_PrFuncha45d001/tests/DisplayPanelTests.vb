@@ -38,7 +38,7 @@ Public Class DisplayPanelTests
             Assert.Equal(Device(s, "Var.EpsilonR"), Shown(panel, 1))
             ' DielectricClassTable: class 1 is "1.9 - 4".
             Assert.Equal("1", Device(s, "Var.DielectricClass"))
-            Assert.Equal("1.9 - 4", Row(panel, 3).ValueAsText)
+            Assert.Equal("1.9 - 4", DtmSession.Row(panel, 3).ValueAsText)
         End Using
     End Sub
 
@@ -54,11 +54,11 @@ Public Class DisplayPanelTests
             s.WaitUntil(Function() answered.Count = 31)
 
             Assert.Equal("0", Shown(panel, 0))
-            Assert.False(Row(panel, 1).Visible)
+            Assert.False(DtmSession.Row(panel, 1).Visible)
             Assert.Equal(Device(s, "Var.NoSignalCount"), Shown(panel, 2))
             Assert.Equal("1", Shown(panel, 2))
-            Assert.True(Row(panel, 3).Visible)
-            Assert.Equal(Row(panel, 2).Top + 2, Row(panel, 3).Top)
+            Assert.True(DtmSession.Row(panel, 3).Visible)
+            Assert.Equal(DtmSession.Row(panel, 2).Top + 2, DtmSession.Row(panel, 3).Top)
             Dim t As Integer = CInt(Device(s, "Var.NoSignalTime"))
             Assert.Equal(String.Format("{0}D  {1}H  {2}'  {3}'' ", t \ 86400, t Mod 86400 \ 3600, t Mod 3600 \ 60, t Mod 60), Shown(panel, 3))
         End Using
@@ -171,7 +171,7 @@ Public Class DisplayPanelTests
 
             Dim dielectric As CDielectric = CType(s.Open("Dielectric settings"), CDielectric)
             dielectric.btnUpdate.PerformClick()
-            Assert.Equal("4 - 10", Row(dielectric, 3).ValueAsText)
+            Assert.Equal("4 - 10", DtmSession.Row(dielectric, 3).ValueAsText)
 
             Dim history As CErrorHistory = CType(s.Open("Error history"), CErrorHistory)
             history.btnUpdate.PerformClick()
@@ -246,12 +246,8 @@ Public Class DisplayPanelTests
         Return CStr(Math.Round(Number(a_Text) * l_Scale) / l_Scale)
     End Function
 
-    Private Shared Function Row(ByVal a_Panel As Control, ByVal a_ArgIndex As Integer) As CParameter
-        Return DtmSession.Find(Of CParameter)(a_Panel, Function(p) p.ArgIndex = a_ArgIndex)
-    End Function
-
-    Private Shared Function Shown(ByVal a_Panel As Control, ByVal a_ArgIndex As Integer) As String
-        Return Row(a_Panel, a_ArgIndex).ValueAsText
+    Private Shared Function Shown(ByVal a_Panel As IExternGUIControl, ByVal a_ArgIndex As Integer) As String
+        Return DtmSession.Row(a_Panel, a_ArgIndex).ValueAsText
     End Function
 
     Private Shared Function Listed(ByVal a_Summary As CSummaryInfo) As String()

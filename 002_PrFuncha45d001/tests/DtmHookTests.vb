@@ -146,7 +146,7 @@ Public Class DtmHookTests
             Dim opened As IExternGUIControl = s.Open("Installation setup")
             Dim nextButton = DtmSession.Button(opened, "Next")
             nextButton.PerformClick()
-            Dim height = Function() DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1)
+            Dim height = Function() DtmSession.Row(opened, 1)
 
             height().TextBox1.Text = "1.5"
             Assert.Equal("2..30", s.Frame.Dtm.Store("Tank height").Range)
@@ -211,7 +211,7 @@ Public Class DtmHookTests
             opened = s.Open("Installation setup")
             DtmSession.Button(opened, "Next").PerformClick()
             DtmSession.Button(opened, "Next").PerformClick()
-            Assert.Equal(3, DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 3).ComboBox1.Items.Count)
+            Assert.Equal(3, DtmSession.Row(opened, 3).ComboBox1.Items.Count)
         End Using
     End Sub
 

@@ -16,7 +16,7 @@ Public Class DtmMenuTests
             Assert.Equal("17.5", held(1).Value)
             Assert.Equal("TankHeight.bmp", held(2).Value)
             Assert.Equal("OutputFunctionTable", held(4).Value)
-            Assert.Equal("17.5", DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1).Value)
+            Assert.Equal("17.5", DtmSession.Row(opened, 1).Value)
         End Using
     End Sub
 
@@ -25,7 +25,7 @@ Public Class DtmMenuTests
         Using s As New DtmSession(False)
             Dim opened As IExternGUIControl = s.Open("Installation setup")
             DtmSession.Button(opened, "Next").PerformClick()
-            Dim height As CParameter = DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1)
+            Dim height As CParameter = DtmSession.Row(opened, 1)
 
             height.TextBox1.Text = "12"
             Assert.Equal("12", s.Stored("Tank height"))
@@ -34,7 +34,7 @@ Public Class DtmMenuTests
             height.TextBox1.Text = "99"
             Assert.Equal("99", s.Stored("Tank height"))
             Assert.Equal(TParameterFlags.modified Or TParameterFlags.invalid, s.Frame.Dtm.Store("Tank height").ParameterFlags)
-            Assert.True(DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1).PrmInvalid)
+            Assert.True(DtmSession.Row(opened, 1).PrmInvalid)
         End Using
     End Sub
 

@@ -82,6 +82,11 @@ Friend Class DtmSession
         Return Find(Of JALDETO.GUI.Controls.CJaldetoButton)(a_Function.ExternControl, Function(b) CStr(b.Tag) = a_Tag)
     End Function
 
+    ''' <summary>The function's parameter row of an argument; with a_Shown, only one that is shown now (a wizard's page).</summary>
+    Public Shared Function Row(ByVal a_Function As IExternGUIControl, ByVal a_ArgIndex As Integer, Optional ByVal a_Shown As Boolean = False) As CParameter
+        Return Find(Of CParameter)(a_Function.ExternControl, Function(p) p.ArgIndex = a_ArgIndex AndAlso (Not a_Shown OrElse p.Visible))
+    End Function
+
     ''' <summary>Clicks a control as the mouse does, also one without PerformClick (a label).</summary>
     Public Shared Sub Click(ByVal a_Control As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a_Control, New Object() {EventArgs.Empty})

@@ -12,7 +12,7 @@ Public Class SetupWizardTests
 
     ''' <summary>The wizard's parameter row of an argument that is shown now.</summary>
     Private Shared Function Row(ByVal a_Wizard As IExternGUIControl, ByVal a_Arg As Integer) As CParameter
-        Return DtmSession.Find(Of CParameter)(a_Wizard.ExternControl, Function(p) p.ArgIndex = a_Arg AndAlso p.Visible)
+        Return DtmSession.Row(a_Wizard, a_Arg, True)
     End Function
 
     ''' <summary>Selects the entry of a value in a combo row.</summary>
