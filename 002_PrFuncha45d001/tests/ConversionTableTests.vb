@@ -5,14 +5,6 @@ Imports C1.Win.C1FlexGrid
 ''' <summary>The conversion table editor as the DTM's menu opens it: cells typed into its grid, points inserted and deleted, CSV import, Accept and Delete table.</summary>
 Public Class ConversionTableTests
 
-    ''' <summary>Types a value into a grid cell as a user does: the cell becomes current, its editor opens, the text goes in and the edit is committed.</summary>
-    Private Shared Sub Type(ByVal a_Grid As C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer, ByVal a_Text As String)
-        a_Grid.Select(a_Row, a_Col)
-        Assert.True(a_Grid.BeginEdit(True))
-        a_Grid.Editor.Text = a_Text
-        a_Grid.EndEdit()
-    End Sub
-
     ''' <summary>The device's value of an item.</summary>
     Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
         Dim l_Value As String = Nothing
@@ -29,13 +21,13 @@ Public Class ConversionTableTests
             Assert.Equal("Volume    [m3]", grid.Item(0, 2))
             Assert.False(table.btnAccept.Enabled)
 
-            Type(grid, 3, 1, "20")
-            Type(grid, 3, 2, "200")
+            DtmSession.EditCell(grid, 3, 1, "20")
+            DtmSession.EditCell(grid, 3, 2, "200")
             grid.Select(2, 1)
             table.btnInsert.PerformClick()
             Assert.Null(grid.Item(2, 1))
-            Type(grid, 2, 1, "5")
-            Type(grid, 2, 2, "50")
+            DtmSession.EditCell(grid, 2, 1, "5")
+            DtmSession.EditCell(grid, 2, 2, "50")
             grid.Select(1, 1)
             table.btnDelete.PerformClick()
             Assert.Equal({5.0, 10.0, 20.0}, {CDbl(grid.Item(1, 1)), CDbl(grid.Item(2, 1)), CDbl(grid.Item(3, 1))})
@@ -71,16 +63,16 @@ Public Class ConversionTableTests
             Dim grid As C1FlexGrid = table.fgTable
             Dim small As String = table.Translator.GetEntry("ConversionTable_ValueIsSmall")
 
-            Type(grid, 3, 1, "8")
-            Type(grid, 3, 2, "90")
-            Type(grid, 3, 2, "-1")
+            DtmSession.EditCell(grid, 3, 1, "8")
+            DtmSession.EditCell(grid, 3, 2, "90")
+            DtmSession.EditCell(grid, 3, 2, "-1")
             Assert.Equal({small & "10", small & "100", table.Translator.GetEntry("ConversionTable_ValueLessZero")}, s.Messages)
             Assert.Null(grid.Item(3, 1))
             Assert.Null(grid.Item(3, 2))
 
-            Type(grid, 2, 1, "12")
-            Type(grid, 3, 1, "12.5")
-            Type(grid, 3, 2, "150")
+            DtmSession.EditCell(grid, 2, 1, "12")
+            DtmSession.EditCell(grid, 3, 1, "12.5")
+            DtmSession.EditCell(grid, 3, 2, "150")
             Assert.Equal({12.0, 12.5, 150.0}, {CDbl(grid.Item(2, 1)), CDbl(grid.Item(3, 1)), CDbl(grid.Item(3, 2))})
             Assert.Equal(3, s.Messages.Count)
             Assert.True(table.btnAccept.Enabled)

@@ -87,6 +87,14 @@ Friend Class DtmSession
         Return Find(Of CParameter)(a_Function.ExternControl, Function(p) p.ArgIndex = a_ArgIndex AndAlso (Not a_Shown OrElse p.Visible))
     End Function
 
+    ''' <summary>Types a value into a grid cell as a user does: the cell becomes current, its editor opens, the text goes in and the edit is committed.</summary>
+    Public Shared Sub EditCell(ByVal a_Grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer, ByVal a_Text As String)
+        a_Grid.Select(a_Row, a_Col)
+        Assert.True(a_Grid.BeginEdit(True))
+        a_Grid.Editor.Text = a_Text
+        a_Grid.EndEdit()
+    End Sub
+
     ''' <summary>Clicks a control as the mouse does, also one without PerformClick (a label).</summary>
     Public Shared Sub Click(ByVal a_Control As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(a_Control, New Object() {EventArgs.Empty})

@@ -355,14 +355,8 @@ Public Class SetupWizardTests
             Press(w, "Next")
             Assert.Equal({0.0, 0.0, 2.0, 15.708}, {CDbl(w.fgTable(1, 1)), CDbl(w.fgTable(1, 2)), CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
 
-            w.fgTable.Select(5, 2)
-            w.fgTable.BeginEdit(True)
-            w.fgTable.Editor.Text = "-1"
-            w.fgTable.EndEdit()
-            w.fgTable.Select(5, 1)
-            w.fgTable.BeginEdit(True)
-            w.fgTable.Editor.Text = "0.1"
-            w.fgTable.EndEdit()
+            DtmSession.EditCell(w.fgTable, 5, 2, "-1")
+            DtmSession.EditCell(w.fgTable, 5, 1, "0.1")
             Assert.Equal({w.Translator.GetEntry("ConversionTable_ValueLessZero"), w.Translator.GetEntry("ConversionTable_ValueIsSmall") & CStr(CSng(0.207))},
                          s.Messages)
             Assert.Equal(0.276, CDbl(w.fgTable(5, 1)))
