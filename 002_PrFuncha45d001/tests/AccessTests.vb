@@ -22,9 +22,7 @@ Public Class AccessTests
             Assert.Contains(pw.Translator.GetEntry("MethodPasswords_ActualAccessService"), pw.lblHeader.Text)
             Assert.Equal("2", s.Stored("Access level"))
             Assert.Equal(LOCKED_GROUP, s.Frame.Dtm.Store("Service").TreeItemFlags)
-            Dim level As String = Nothing
-            s.Device.Read("Cmd171.AccessLevel", level)
-            Assert.Equal("2", level)
+            Assert.Equal("2", s.DeviceValue("Cmd171.AccessLevel"))
 
             pw.KrButtonOK.PerformClick()
             s.WaitUntil(Function() s.Messages.Count = 2)

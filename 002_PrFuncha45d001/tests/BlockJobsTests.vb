@@ -52,7 +52,7 @@ Public Class BlockJobsTests
             s.Answers.Enqueue(DialogResult.Yes)
             es.btnDownload.PerformClick()
             s.WaitUntil(Function() s.Messages.Contains(es.Translator.GetEntry("msg_ES_Downloaded")))
-            s.WaitUntil(Function() DeviceValue(s, "Var.ESEnable") = "1")
+            s.WaitUntil(Function() s.DeviceValue("Var.ESEnable") = "1")
 
             s.Answers.Enqueue(DialogResult.Yes)
             es.btnUpload.PerformClick()
@@ -225,12 +225,6 @@ Public Class BlockJobsTests
         Return Double.TryParse(a_Expected, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Expected) AndAlso
             Double.TryParse(a_Actual, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Actual) AndAlso
             CSng(l_Expected) = CSng(l_Actual)
-    End Function
-
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
     End Function
 
     Private Shared Function NewFolder() As String

@@ -1,29 +1,23 @@
 ''' <summary>The calibration point panel as the DTM's menu opens it (4 mA and 20 mA entries), online with the simulated transmitter.</summary>
 Public Class CalibrationPointTests
 
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
     <Fact>
     Public Sub SavesTheMeasuredValueWhileTheOutputIsFixedAt4mA()
         Using s As New DtmSession()
             Dim panel As CCalibrationPoint = CType(s.Open("Calibration point 4 mA"), CCalibrationPoint)
             panel.btnSetCalMode.PerformClick()
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
-            Assert.Equal("4", DeviceValue(s, "Cmd2.LoopCurrent"))
+            Assert.Equal("4", s.DeviceValue("Cmd2.LoopCurrent"))
 
             DtmSession.Row(panel, 2).TextBox1.Text = "4.05"
             panel.btnStoreValue.PerformClick()
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
-            Assert.Equal("4.05", DeviceValue(s, "Cmd45.MeasuredCurrent"))
+            Assert.Equal("4.05", s.DeviceValue("Cmd45.MeasuredCurrent"))
 
             panel.btnExitCal.PerformClick()
             s.WaitUntil(Function() panel.btnSetCalMode.Enabled)
             Assert.Equal({panel.Translator.GetEntry("msg_CalibrationModeIsOff")}, s.Messages)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
         End Using
     End Sub
 
@@ -44,7 +38,7 @@ Public Class CalibrationPointTests
             s.Device.Write({"Var.WriteProtection"}, {"0"})
             panel.btnSetCalMode.PerformClick()
             s.WaitUntil(Function() panel.btnStoreValue.Enabled)
-            Assert.Equal("20", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("20", s.DeviceValue("Cmd40.FixedCurrent"))
             Assert.Equal({False, True, True}, {panel.btnSetCalMode.Enabled, panel.btnStoreValue.Enabled, panel.btnExitCal.Enabled})
             Assert.True(DtmSession.Row(panel, 2).Visible)
 
@@ -52,7 +46,7 @@ Public Class CalibrationPointTests
             DtmSession.Row(panel, 2).TextBox1.Text = "21"
             panel.btnStoreValue.PerformClick()
             Assert.Equal(panel.Translator.GetEntry("msg_ParameterIsInvalid"), s.Messages(1))
-            Assert.Equal("20", DeviceValue(s, "Cmd46.MeasuredCurrent"))
+            Assert.Equal("20", s.DeviceValue("Cmd46.MeasuredCurrent"))
 
             ' Closing during calibration asks; No keeps the panel open.
             s.Answers.Enqueue(DialogResult.No)
@@ -62,10 +56,10 @@ Public Class CalibrationPointTests
             DtmSession.Row(panel, 2).TextBox1.Text = "19.95"
             panel.btnStoreValue.PerformClick()
             s.WaitUntil(Function() panel.btnExitCal.Enabled)
-            Assert.Equal("19.95", DeviceValue(s, "Cmd46.MeasuredCurrent"))
+            Assert.Equal("19.95", s.DeviceValue("Cmd46.MeasuredCurrent"))
             panel.btnExitCal.PerformClick()
             s.WaitUntil(Function() panel.btnSetCalMode.Enabled)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
             Assert.True(s.Frame.GuiControl.CloseFunction())
         End Using
     End Sub

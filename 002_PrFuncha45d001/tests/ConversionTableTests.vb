@@ -5,13 +5,6 @@ Imports C1.Win.C1FlexGrid
 ''' <summary>The conversion table editor as the DTM's menu opens it: cells typed into its grid, points inserted and deleted, CSV import, Accept and Delete table.</summary>
 Public Class ConversionTableTests
 
-    ''' <summary>The device's value of an item.</summary>
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
     <Fact>
     Public Sub EditedTableIsAcceptedAndReachesTheDevice()
         Using s As New DtmSession()
@@ -37,8 +30,8 @@ Public Class ConversionTableTests
             Assert.Equal({"5", "50", "20", "200"}, {s.Stored("L_0"), s.Stored("V_0"), s.Stored("L_2"), s.Stored("V_2")})
             s.Frame.Download()
             s.WaitUntil(Function() s.Frame.Text.EndsWith("download 100 %"))
-            Assert.Equal({"3", "5", "50", "20", "200"}, {DeviceValue(s, "Var.TableSize"), DeviceValue(s, "Var.TableLevel0"),
-                                                          DeviceValue(s, "Var.TableValue0"), DeviceValue(s, "Var.TableLevel2"), DeviceValue(s, "Var.TableValue2")})
+            Assert.Equal({"3", "5", "50", "20", "200"}, {s.DeviceValue("Var.TableSize"), s.DeviceValue("Var.TableLevel0"),
+                                                          s.DeviceValue("Var.TableValue0"), s.DeviceValue("Var.TableLevel2"), s.DeviceValue("Var.TableValue2")})
         End Using
     End Sub
 

@@ -1,12 +1,6 @@
 ''' <summary>The current output simulation as the DTM's menu opens it.</summary>
 Public Class CurrentSimulationTests
 
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
     ''' <summary>Types into a box of the panel as a user does (the panel takes only what is typed into the focused box).</summary>
     Private Shared Sub Type(ByVal a_Box As TextBox, ByVal a_Text As String)
         Assert.True(a_Box.Focus())
@@ -22,14 +16,14 @@ Public Class CurrentSimulationTests
             s.WaitUntil(Function() panel.btnStop.Enabled)
             Assert.Equal("12.500  mA", panel.lbl_FixedValue.Text)
             Assert.True(panel.pnl_CurrentState.Visible)
-            Assert.Equal({"12.5", "12.5"}, {DeviceValue(s, "Cmd40.FixedCurrent"), DeviceValue(s, "Cmd2.LoopCurrent")})
-            Assert.Equal(8, CInt(DeviceValue(s, "Var.FieldDeviceStatus")) And 8)
+            Assert.Equal({"12.5", "12.5"}, {s.DeviceValue("Cmd40.FixedCurrent"), s.DeviceValue("Cmd2.LoopCurrent")})
+            Assert.Equal(8, CInt(s.DeviceValue("Var.FieldDeviceStatus")) And 8)
 
             panel.btnStop.PerformClick()
             s.WaitUntil(Function() panel.btnStart.Enabled)
             Assert.False(panel.btnStop.Enabled)
             Assert.False(panel.pnl_CurrentState.Visible)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
             Assert.True(s.Frame.GuiControl.CloseFunction())
             Assert.Empty(s.Messages)
         End Using
@@ -49,7 +43,7 @@ Public Class CurrentSimulationTests
             Assert.Equal({"5.000", "500"}, {panel.tbxProcessVal.Text, CStr(panel.TrackBar1.Value)})
             panel.btnStart.PerformClick()
             s.WaitUntil(Function() panel.btnStop.Enabled)
-            Assert.Equal("12", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("12", s.DeviceValue("Cmd40.FixedCurrent"))
 
             ' A process value outside its range is held at its end and turns blue.
             Type(panel.tbxProcessVal, "11")

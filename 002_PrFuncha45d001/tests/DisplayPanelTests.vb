@@ -16,12 +16,12 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 10)
 
-            Assert.Equal(Device(s, "Var.OperatingHours"), Shown(panel, 0))
+            Assert.Equal(s.DeviceValue("Var.OperatingHours"), Shown(panel, 0))
             Assert.Equal(Rounded(answered("Var.Temperature"), 1), Shown(panel, 1))
             Assert.Equal(Rounded(answered("Var.Level"), 3), Shown(panel, 2))
             Assert.Equal(CStr(Number(answered("Var.SNR"))), Shown(panel, 3))
             Assert.Equal(Rounded(answered("Cmd2.LoopCurrent"), 3), Shown(panel, 5))
-            Assert.Equal(Rounded(Device(s, "Var.Reflection"), 2), Shown(panel, 8))
+            Assert.Equal(Rounded(s.DeviceValue("Var.Reflection"), 2), Shown(panel, 8))
         End Using
     End Sub
 
@@ -35,9 +35,9 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 4)
 
-            Assert.Equal(Device(s, "Var.EpsilonR"), Shown(panel, 1))
+            Assert.Equal(s.DeviceValue("Var.EpsilonR"), Shown(panel, 1))
             ' DielectricClassTable: class 1 is "1.9 - 4".
-            Assert.Equal("1", Device(s, "Var.DielectricClass"))
+            Assert.Equal("1", s.DeviceValue("Var.DielectricClass"))
             Assert.Equal("1.9 - 4", DtmSession.Row(panel, 3).ValueAsText)
         End Using
     End Sub
@@ -55,11 +55,11 @@ Public Class DisplayPanelTests
 
             Assert.Equal("0", Shown(panel, 0))
             Assert.False(DtmSession.Row(panel, 1).Visible)
-            Assert.Equal(Device(s, "Var.NoSignalCount"), Shown(panel, 2))
+            Assert.Equal(s.DeviceValue("Var.NoSignalCount"), Shown(panel, 2))
             Assert.Equal("1", Shown(panel, 2))
             Assert.True(DtmSession.Row(panel, 3).Visible)
             Assert.Equal(DtmSession.Row(panel, 2).Top + 2, DtmSession.Row(panel, 3).Top)
-            Dim t As Integer = CInt(Device(s, "Var.NoSignalTime"))
+            Dim t As Integer = CInt(s.DeviceValue("Var.NoSignalTime"))
             Assert.Equal(String.Format("{0}D  {1}H  {2}'  {3}'' ", t \ 86400, t Mod 86400 \ 3600, t Mod 3600 \ 60, t Mod 60), Shown(panel, 3))
         End Using
     End Sub
@@ -76,8 +76,8 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 4)
 
-            Assert.Equal(Device(s, "Var.MinAmplitude"), Shown(panel, 0))
-            Assert.Equal(Device(s, "Var.MinPeak"), Shown(panel, 2))
+            Assert.Equal(s.DeviceValue("Var.MinAmplitude"), Shown(panel, 0))
+            Assert.Equal(s.DeviceValue("Var.MinPeak"), Shown(panel, 2))
             Assert.Equal("0.8", Shown(panel, 3))
         End Using
     End Sub
@@ -93,7 +93,7 @@ Public Class DisplayPanelTests
             Dim panel As CUpdateStatus = CType(s.Open("Device status"), CUpdateStatus)
             s.WaitUntil(Function() answered.Count = 6)
             For i As Integer = 0 To 5
-                Assert.Equal(Device(s, status(i, 1)), s.Stored(status(i, 0)))
+                Assert.Equal(s.DeviceValue(status(i, 1)), s.Stored(status(i, 0)))
             Next
             Assert.Equal("1", s.Stored("Peak error status"))
 
@@ -102,7 +102,7 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 6)
             For i As Integer = 0 To 5
-                Assert.Equal(Device(s, status(i, 1)), s.Stored(status(i, 0)))
+                Assert.Equal(s.DeviceValue(status(i, 1)), s.Stored(status(i, 0)))
             Next
             Assert.Equal("0", s.Stored("Peak error status"))
         End Using
@@ -153,7 +153,7 @@ Public Class DisplayPanelTests
             s.WaitUntil(Function() answered.ContainsKey("Var.SelfTestResult") AndAlso Not panel.ProgBar.Visible)
 
             Assert.Equal(16.0, panel.ProgBar.Value)
-            Dim result As Integer = CInt(Device(s, "Var.SelfTestResult"))
+            Dim result As Integer = CInt(s.DeviceValue("Var.SelfTestResult"))
             Assert.Equal((result And 2) <> 0, panel.cbxRomErr.Checked)
             Assert.Equal((result And 4) <> 0, panel.cbxRamErr.Checked)
             Assert.True(panel.Enabled)
@@ -223,13 +223,6 @@ Public Class DisplayPanelTests
         Dim l_Values As New Dictionary(Of String, String)
         AddHandler s.Frame.Dtm.Environment.Communication.ReadAsyncEvent, Sub(e As IReadItemEventArgs) l_Values(e.Item) = e.Value
         Return l_Values
-    End Function
-
-    ''' <summary>The device's own value of an item, read now.</summary>
-    Private Shared Function Device(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        Assert.Equal(0, CInt(s.Device.Read(a_Item, l_Value)))
-        Return l_Value
     End Function
 
     Private Shared Sub Write(ByVal s As DtmSession, ByVal a_Item As String, ByVal a_Value As String)

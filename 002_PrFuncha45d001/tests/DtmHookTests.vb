@@ -15,12 +15,6 @@ Public Class DtmHookTests
         Return s.Frame.Dtm.Description.Hooks.Find(Function(h) h.Name = a_Hook).Arguments(a_Index).Value
     End Function
 
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
     Private Shared Function Connection(ByVal s As DtmSession) As ICommunication
         Return s.Frame.Dtm.Environment.Communication
     End Function
@@ -111,12 +105,12 @@ Public Class DtmHookTests
             s.WaitUntil(Function() s.Messages.Count = 2)
             Assert.Equal(HookText(s, "Fixed current write permission", 3), s.Messages(0))
             Assert.EndsWith(CTransmitter.ResponseText(CTransmitter.RC_WRITE_PROTECTED), s.Messages(1))
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
 
             ' At level 1 the item's level (1) is enough.
             s.Frame.Dtm.Environment.UserLevel = 1
             simulation.btnStart.PerformClick()
-            s.WaitUntil(Function() DeviceValue(s, "Cmd40.FixedCurrent") = "4")
+            s.WaitUntil(Function() s.DeviceValue("Cmd40.FixedCurrent") = "4")
             Assert.Equal(2, s.Messages.Count)
         End Using
     End Sub
@@ -128,13 +122,13 @@ Public Class DtmHookTests
             Dim codes = Write(s, {"Var.TableLevel1", "Var.TableLevel5"}, {"7", "9"})
             Assert.Equal(CTransmitter.RC_SUCCESS, codes("Var.TableLevel1"))
             Assert.Equal(CTransmitter.RC_WRITE_PROTECTED, codes("Var.TableLevel5"))
-            Assert.Equal("7", DeviceValue(s, "Var.TableLevel1"))
-            Assert.Equal("0", DeviceValue(s, "Var.TableLevel5"))
+            Assert.Equal("7", s.DeviceValue("Var.TableLevel1"))
+            Assert.Equal("0", s.DeviceValue("Var.TableLevel5"))
 
             ' The write protection is asked for first; No refuses it.
             s.Answers.Enqueue(DialogResult.No)
             Assert.Equal(CTransmitter.RC_WRITE_PROTECTED, Write(s, {"Var.WriteProtection"}, {"1"})("Var.WriteProtection"))
-            Assert.Equal("0", DeviceValue(s, "Var.WriteProtection"))
+            Assert.Equal("0", s.DeviceValue("Var.WriteProtection"))
             Assert.Equal("0", s.Stored("Write protection set here"))
         End Using
     End Sub

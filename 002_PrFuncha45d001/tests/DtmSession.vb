@@ -66,6 +66,13 @@ Friend Class DtmSession
         Return Frame.Dtm.Store(a_Parameter).Value
     End Function
 
+    ''' <summary>The transmitter's own value of an item, read now; the read must succeed.</summary>
+    Public Function DeviceValue(ByVal a_Item As String) As String
+        Dim l_Value As String = Nothing
+        Assert.Equal(CTransmitter.RC_SUCCESS, Device.Read(a_Item, l_Value))
+        Return l_Value
+    End Function
+
     ''' <summary>The first control of type T under a_Root (depth first) that the condition accepts.</summary>
     Public Shared Function Find(Of T As Control)(ByVal a_Root As Control, Optional ByVal a_Condition As Func(Of T, Boolean) = Nothing) As T
         For Each l_Child As Control In a_Root.Controls

@@ -34,13 +34,6 @@ Public Class SetupWizardTests
         Return l_Results.ToArray()
     End Function
 
-    ''' <summary>The transmitter's value of an item.</summary>
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        Assert.Equal(CByte(0), s.Device.Read(a_Item, l_Value))
-        Return l_Value
-    End Function
-
     <Fact>
     Public Sub InstallationSetupWritesItsSevenValuesToTheDevice()
         Using s As New DtmSession()
@@ -66,9 +59,9 @@ Public Class SetupWizardTests
             Assert.Equal("TANK7", s.Stored("Tag"))
             Assert.Contains("TANK7", s.Stored("InstallationSetupSummary"))
             Assert.Equal({"12", "2", "1", "1", "11", "1", "TANK7"},
-                         {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.OutputRange"),
-                          DeviceValue(s, "Var.Distance4mA"), DeviceValue(s, "Var.Distance20mA"), DeviceValue(s, "Var.ErrorMode"),
-                          DeviceValue(s, "Var.Tag")})
+                         {s.DeviceValue("Var.TankHeight"), s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.OutputRange"),
+                          s.DeviceValue("Var.Distance4mA"), s.DeviceValue("Var.Distance20mA"), s.DeviceValue("Var.ErrorMode"),
+                          s.DeviceValue("Var.Tag")})
         End Using
     End Sub
 
@@ -93,8 +86,8 @@ Public Class SetupWizardTests
             s.WaitUntil(Function() w.ExternControl.Enabled)
             Assert.StartsWith("Output function:", s.Stored("OutputSetupSummary"))
             Assert.Equal({"2", "2", "9", "1", "1"},
-                         {DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA"), DeviceValue(s, "Var.Distance20mA"),
-                          DeviceValue(s, "Var.OutputRange"), DeviceValue(s, "Var.ErrorMode")})
+                         {s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.Distance4mA"), s.DeviceValue("Var.Distance20mA"),
+                          s.DeviceValue("Var.OutputRange"), s.DeviceValue("Var.ErrorMode")})
         End Using
     End Sub
 
@@ -122,7 +115,7 @@ Public Class SetupWizardTests
             s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not DtmSession.Button(w, "Next").Enabled)
             Assert.Equal("1", s.Stored("Empty spectrum"))
             Assert.NotEqual("", s.Stored("Last upload time"))
-            Assert.Equal("3", DeviceValue(s, "Var.SpectrumType"))
+            Assert.Equal("3", s.DeviceValue("Var.SpectrumType"))
             Assert.Empty(s.Messages)
         End Using
     End Sub
@@ -163,18 +156,18 @@ Public Class SetupWizardTests
             Dim w As CMethodCurrentCalibration = CType(s.Open("Current output calibration"), CMethodCurrentCalibration)
             Press(w, "Next")
             s.WaitUntil(Function() w.Enabled AndAlso w.TextBox1.Visible)
-            Assert.Equal("4", DeviceValue(s, "Cmd2.LoopCurrent"))
+            Assert.Equal("4", s.DeviceValue("Cmd2.LoopCurrent"))
             w.TextBox1.Text = "4.02"
             Press(w, "Next")
             s.WaitUntil(Function() w.Enabled AndAlso w.TextBox1.Text = "20")
-            Assert.Equal("20", DeviceValue(s, "Cmd2.LoopCurrent"))
+            Assert.Equal("20", s.DeviceValue("Cmd2.LoopCurrent"))
             w.TextBox1.Text = "19.97"
             Press(w, "Next")
 
             s.WaitUntil(Function() w.Enabled AndAlso Not w.TextBox1.Visible)
-            Assert.Equal(4.02, Val(DeviceValue(s, "Cmd45.MeasuredCurrent")), 5)
-            Assert.Equal(19.97, Val(DeviceValue(s, "Cmd46.MeasuredCurrent")), 5)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal(4.02, Val(s.DeviceValue("Cmd45.MeasuredCurrent")), 5)
+            Assert.Equal(19.97, Val(s.DeviceValue("Cmd46.MeasuredCurrent")), 5)
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
             Assert.Empty(s.Messages)
         End Using
     End Sub
@@ -193,7 +186,7 @@ Public Class SetupWizardTests
             s.Answers.Enqueue(DialogResult.Yes)
             Press(installation, "Next")
             s.WaitUntil(Function() installation.IsDisposed)
-            Assert.Equal("12", DeviceValue(s, "Var.TankHeight"))
+            Assert.Equal("12", s.DeviceValue("Var.TankHeight"))
 
             Press(w, "Next")
             Dim spectrum As CMethodEmptySpectrumSetup_2 = DtmSession.Find(Of CMethodEmptySpectrumSetup_2)(w)
@@ -222,7 +215,7 @@ Public Class SetupWizardTests
             s.Answers.Enqueue(DialogResult.Yes)
             Press(output, "Next")
             s.WaitUntil(Function() output.IsDisposed)
-            Assert.Equal("2", DeviceValue(s, "Var.OutputFunction"))
+            Assert.Equal("2", s.DeviceValue("Var.OutputFunction"))
 
             Assert.Equal({"12", "2"}, {s.Stored("Tank height"), s.Stored("Output function")})
             Assert.Equal({"Success", "Success", "NotImplemented", "Success"}, Results(w))
@@ -251,10 +244,10 @@ Public Class SetupWizardTests
             Press(c, "Next")
             Assert.Equal({c.Translator.GetEntry("msg_IncorrectInput"), c.Translator.GetEntry("MethodCurrentCalibration_ValueOutOfRange") & "4..8"},
                          s.Messages.GetRange(1, 2))
-            Assert.Equal("4", DeviceValue(s, "Cmd45.MeasuredCurrent"))
+            Assert.Equal("4", s.DeviceValue("Cmd45.MeasuredCurrent"))
             Press(c, "Cancel")
             s.WaitUntil(Function() c.Enabled)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
         End Using
     End Sub
 
@@ -277,7 +270,7 @@ Public Class SetupWizardTests
             Row(w, 13).TextBox1.Text = "3"
             Press(w, "Cancel")
             Assert.Equal({"1", "0"}, {s.Stored("Output function"), s.Stored("Distance at 4 mA")})
-            Assert.Equal({"10", "1", "0"}, {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA")})
+            Assert.Equal({"10", "1", "0"}, {s.DeviceValue("Var.TankHeight"), s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.Distance4mA")})
 
             Dim complete As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
             Press(complete, "Next")
