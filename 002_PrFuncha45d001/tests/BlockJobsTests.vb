@@ -63,41 +63,36 @@ Public Class BlockJobsTests
 
     <Fact>
     Public Sub ConfigurationExportedWithTheEmptySpectrumImportsBackTheSameValues()
-        Dim folder As String = NewFolder()
-        Try
-            Using s As New DtmSession()
-                Dim file As String = Path.Combine(folder, "tank.cfg")
-                Dim es As CUpDownEmptySpectrum = CType(s.Open("Empty spectrum upload and download"), CUpDownEmptySpectrum)
-                s.Answers.Enqueue(DialogResult.Yes)
-                es.btnUpload.PerformClick()
-                s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "")
-                Dim spectrum As String = s.Stored("Empty spectrum data")
-                Dim values As Dictionary(Of String, String) = ConfigurationValues(s)
-                Export(s, file, "round trip")
-                Assert.Equal("RADAR  DATA 1.00round trip", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(file), 0, 26))
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim file As String = folder.File("tank.cfg")
+            Dim es As CUpDownEmptySpectrum = CType(s.Open("Empty spectrum upload and download"), CUpDownEmptySpectrum)
+            s.Answers.Enqueue(DialogResult.Yes)
+            es.btnUpload.PerformClick()
+            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "")
+            Dim spectrum As String = s.Stored("Empty spectrum data")
+            Dim values As Dictionary(Of String, String) = ConfigurationValues(s)
+            Export(s, file, "round trip")
+            Assert.Equal("RADAR  DATA 1.00round trip", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(file), 0, 26))
 
-                s.Frame.Dtm.Store("Tag").Value = "OTHER"
-                s.Frame.Dtm.Store("Tank height").Value = "21.5"
-                s.Frame.Dtm.Store("Length unit").Value = "49"
-                s.Frame.Dtm.Store("L_1").Value = "7.5"
-                s.Frame.Dtm.Store("Empty spectrum data").Value = ""
-                Dim wizard As CExportImport_3 = StartImport(s, file)
-                wizard.cbConfigData.Checked = True
-                wizard.cbConversionData.Checked = True
-                wizard.cbEmptySpectrum.Checked = True
-                DtmSession.Button(wizard, "Next").PerformClick()
-                Assert.Equal("round trip", wizard.txtFileComment.Text.Trim())
-                DtmSession.Button(wizard, "Next").PerformClick()
+            s.Frame.Dtm.Store("Tag").Value = "OTHER"
+            s.Frame.Dtm.Store("Tank height").Value = "21.5"
+            s.Frame.Dtm.Store("Length unit").Value = "49"
+            s.Frame.Dtm.Store("L_1").Value = "7.5"
+            s.Frame.Dtm.Store("Empty spectrum data").Value = ""
+            Dim wizard As CExportImport_3 = StartImport(s, file)
+            wizard.cbConfigData.Checked = True
+            wizard.cbConversionData.Checked = True
+            wizard.cbEmptySpectrum.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal("round trip", wizard.txtFileComment.Text.Trim())
+            DtmSession.Button(wizard, "Next").PerformClick()
 
-                For Each l_Value In values
-                    Assert.True(SameValue(l_Value.Value, s.Stored(l_Value.Key)), l_Value.Key & ": " & l_Value.Value & " <> " & s.Stored(l_Value.Key))
-                Next
-                ' The spectrum read from the device on export; the file keeps no source and type (import gives 0 and 1).
-                Assert.Equal(spectrum.Remove(4, 4), s.Stored("Empty spectrum data").Remove(4, 4))
-            End Using
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+            For Each l_Value In values
+                Assert.True(SameValue(l_Value.Value, s.Stored(l_Value.Key)), l_Value.Key & ": " & l_Value.Value & " <> " & s.Stored(l_Value.Key))
+            Next
+            ' The spectrum read from the device on export; the file keeps no source and type (import gives 0 and 1).
+            Assert.Equal(spectrum.Remove(4, 4), s.Stored("Empty spectrum data").Remove(4, 4))
+        End Using
     End Sub
 
     <Fact>
@@ -128,39 +123,34 @@ Public Class BlockJobsTests
 
     <Fact>
     Public Sub ImportLeavesOutThePartsNotSelected()
-        Dim folder As String = NewFolder()
-        Try
-            Using s As New DtmSession()
-                Dim file As String = Path.Combine(folder, "tank.dat")
-                Export(s, file, "")
-                Dim level As String = s.Stored("L_1")
-                s.Frame.Dtm.Store("Tank height").Value = "21.5"
-                s.Frame.Dtm.Store("L_1").Value = "7.5"
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim file As String = folder.File("tank.dat")
+            Export(s, file, "")
+            Dim level As String = s.Stored("L_1")
+            s.Frame.Dtm.Store("Tank height").Value = "21.5"
+            s.Frame.Dtm.Store("L_1").Value = "7.5"
 
-                Dim wizard As CExportImport_3 = StartImport(s, file)
-                Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
-                Assert.False(wizard.cbServiceData.Enabled OrElse wizard.cbCalibData.Enabled)
-                Assert.True(wizard.txtEnterPassword.Visible)
-                DtmSession.Button(wizard, "Next").PerformClick()
-                Assert.Equal(wizard.Translator.GetEntry("ExpImp_PleaseSelectData"), s.Messages.Last())
-                Assert.True(wizard.pnl_Step1.Visible)
+            Dim wizard As CExportImport_3 = StartImport(s, file)
+            Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
+            Assert.False(wizard.cbServiceData.Enabled OrElse wizard.cbCalibData.Enabled)
+            Assert.True(wizard.txtEnterPassword.Visible)
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal(wizard.Translator.GetEntry("ExpImp_PleaseSelectData"), s.Messages.Last())
+            Assert.True(wizard.pnl_Step1.Visible)
 
-                wizard.cbConfigData.Checked = True
-                DtmSession.Button(wizard, "Next").PerformClick()
-                DtmSession.Button(wizard, "Back").PerformClick()
-                Assert.True(wizard.pnl_Step1.Visible)
-                wizard.cbConfigData.Checked = False
-                wizard.cbConversionData.Checked = True
-                DtmSession.Button(wizard, "Next").PerformClick()
-                DtmSession.Button(wizard, "Next").PerformClick()
+            wizard.cbConfigData.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Back").PerformClick()
+            Assert.True(wizard.pnl_Step1.Visible)
+            wizard.cbConfigData.Checked = False
+            wizard.cbConversionData.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Next").PerformClick()
 
-                Assert.Equal(level, s.Stored("L_1"))
-                Assert.Equal("21.5", s.Stored("Tank height"))
-                Assert.Equal("", s.Stored("Empty spectrum data"))
-            End Using
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+            Assert.Equal(level, s.Stored("L_1"))
+            Assert.Equal("21.5", s.Stored("Tank height"))
+            Assert.Equal("", s.Stored("Empty spectrum data"))
+        End Using
     End Sub
 
     ''' <summary>
@@ -225,12 +215,6 @@ Public Class BlockJobsTests
         Return Double.TryParse(a_Expected, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Expected) AndAlso
             Double.TryParse(a_Actual, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Actual) AndAlso
             CSng(l_Expected) = CSng(l_Actual)
-    End Function
-
-    Private Shared Function NewFolder() As String
-        Dim l_Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-        Directory.CreateDirectory(l_Folder)
-        Return l_Folder
     End Function
 
 End Class

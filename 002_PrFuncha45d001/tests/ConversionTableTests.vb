@@ -74,12 +74,10 @@ Public Class ConversionTableTests
 
     <Fact>
     Public Sub ImportTakesAtMostThirtyRowsAndStopsAtAFallingLine()
-        Dim folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-        Directory.CreateDirectory(folder)
-        Try
-            Dim longFile As String = Path.Combine(folder, "long.csv")
+        Using folder As New TempFolder()
+            Dim longFile As String = folder.File("long.csv")
             File.WriteAllLines(longFile, {"Level;Volume"}.Concat(Enumerable.Range(1, 35).Select(Function(i) i & ";" & (i * 10) & ".5")))
-            Dim falling As String = Path.Combine(folder, "falling.csv")
+            Dim falling As String = folder.File("falling.csv")
             File.WriteAllLines(falling, {"Level;Volume", "1;10", "2;20", "3;30", "4;25", "5;50"})
 
             Using s As New DtmSession(False)
@@ -101,9 +99,7 @@ Public Class ConversionTableTests
                 table.btnAccept.PerformClick()
                 Assert.Equal({"3", "3", "30"}, {s.Stored("Table size"), s.Stored("L_2"), s.Stored("V_2")})
             End Using
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+        End Using
     End Sub
 
     <Fact>

@@ -9,24 +9,20 @@ Imports C1.Win.C1Chart
 Public Class DeviceTrendTests
     Implements IDisposable
 
-    Private ReadOnly m_Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "trend-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly m_Folder As New TempFolder()
 
     ''' <summary>Ten o'clock of a day; blocks of the files written here follow it two seconds apart.</summary>
     Private Shared ReadOnly START As New Date(2024, 1, 15, 10, 0, 0)
 
-    Public Sub New()
-        IO.Directory.CreateDirectory(m_Folder)
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        IO.Directory.Delete(m_Folder, True)
+        m_Folder.Dispose()
     End Sub
 
 #Region "Jobs"
 
     <Fact>
     Public Sub RecordsTheDeviceUntilStoppedAndTheRecordingLoadsAgainInEveryView()
-        Dim l_File As String = InFolder("recording.dat")
+        Dim l_File As String = m_Folder.File("recording.dat")
         Using s As New DtmSession()
             Dim trend As CTrendContainer = OpenTrend(s)
             Dim levels As CLvlDistTrend = OpenView(Of CLvlDistTrend)(trend, "Level and Distance Trend")
@@ -74,7 +70,7 @@ Public Class DeviceTrendTests
 
     <Fact>
     Public Sub RecordIsOfferedOnlineAndAnEmptyRecordingIsDeleted()
-        Dim l_File As String = InFolder("empty.dat")
+        Dim l_File As String = m_Folder.File("empty.dat")
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
             s.FileNames.Enqueue(l_File)
@@ -103,13 +99,13 @@ Public Class DeviceTrendTests
         For i As Integer = 1 To 3
             l_First.Block(TrendFile.ID_ANALYSIS, l_Start.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
         Next
-        l_First.Link("chain-0001.dat").Save(InFolder("chain.dat"))
+        l_First.Link("chain-0001.dat").Save(m_Folder.File("chain.dat"))
         Dim l_Second As New TrendFile()
         l_Second.Link("chain.dat").Settings(l_Start)
         For i As Integer = 4 To 5
             l_Second.Block(TrendFile.ID_ANALYSIS, l_Start.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
         Next
-        l_Second.Save(InFolder("chain-0001.dat"))
+        l_Second.Save(m_Folder.File("chain-0001.dat"))
 
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
@@ -122,7 +118,7 @@ Public Class DeviceTrendTests
             Assert.False(trend.CAuxRecordingPanel1.GoNextButtonEnabled)
 
             ' Any file of a chain brings the whole chain, oldest block first.
-            Load(s, trend, InFolder("chain-0001.dat"))
+            Load(s, trend, m_Folder.File("chain-0001.dat"))
             Assert.Equal("5", trend.tbx_NoOfBlocks.Text)
             Assert.Equal({1000.0F, 2000.0F, 3000.0F, 4000.0F, 5000.0F}, Enumerable.Range(0, 5).Select(Function(i) trend.GetNumericalData(i).valLevel))
             Assert.Equal(l_Start.AddSeconds(10), trend.GetTimeStamp(4))
@@ -133,7 +129,7 @@ Public Class DeviceTrendTests
     <Fact>
     Public Sub SavesAsClearsNavigatesAndPlaysBackToTheEnd()
         Dim l_File As String = Recording("five.dat", 5)
-        Dim l_Copy As String = InFolder("copy.dat")
+        Dim l_Copy As String = m_Folder.File("copy.dat")
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
             Load(s, trend, l_File)
@@ -268,11 +264,11 @@ Public Class DeviceTrendTests
         For i As Integer = 0 To 3
             l_File.Block(TrendFile.ID_ANALYSIS, l_Times(i), TrendFile.Analysis(1000 * (i + 1), 4 * (i + 1), 100, CByte(i Mod 2)))
         Next
-        l_File.Save(InFolder("midnight.dat"))
+        l_File.Save(m_Folder.File("midnight.dat"))
 
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
-            Load(s, trend, InFolder("midnight.dat"))
+            Load(s, trend, m_Folder.File("midnight.dat"))
 
             ' Level and distance in the display unit cm, reflection in %, current in mA.
             Dim levels As C1Chart = OpenView(Of CLvlDistTrend)(trend, "Level and Distance Trend").CTrendControl1.C1Chart1
@@ -303,11 +299,11 @@ Public Class DeviceTrendTests
         l_File.Settings(START)
         l_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2), TrendFile.Analysis(2000, 8, 150, a_OperationRequest:=1, a_OperationSensor:=&H203))
         l_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(4), TrendFile.Analysis(2500, 12, 200))
-        l_File.Save(InFolder("two.dat"))
+        l_File.Save(m_Folder.File("two.dat"))
 
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
-            Load(s, trend, InFolder("two.dat"))
+            Load(s, trend, m_Folder.File("two.dat"))
             Dim l_Time As String = Convert.ToString(START.AddSeconds(4))
             Dim l_Spectrum As Double() = Enumerable.Range(0, 512).Select(Function(i) CDbl(TrendFile.SpectrumLine(i, 200))).ToArray()
 
@@ -352,21 +348,21 @@ Public Class DeviceTrendTests
 
     <Fact>
     Public Sub RefusesAFileThatIsNotARecordsFileAndABrokenChain()
-        IO.File.WriteAllText(InFolder("notes.dat"), "Not a recording: " & New String("x"c, 400))
+        IO.File.WriteAllText(m_Folder.File("notes.dat"), "Not a recording: " & New String("x"c, 400))
         ' chain.dat names chain-0001.dat as the next file, which names another one as its previous.
         Dim l_First As New TrendFile()
-        l_First.Settings(START).Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2), TrendFile.Analysis(1000, 4, 100)).Link("chain-0001.dat").Save(InFolder("chain.dat"))
+        l_First.Settings(START).Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2), TrendFile.Analysis(1000, 4, 100)).Link("chain-0001.dat").Save(m_Folder.File("chain.dat"))
         Dim l_Second As New TrendFile()
-        l_Second.Link("other.dat").Settings(START).Block(TrendFile.ID_ANALYSIS, START.AddSeconds(4), TrendFile.Analysis(2000, 4, 100)).Save(InFolder("chain-0001.dat"))
+        l_Second.Link("other.dat").Settings(START).Block(TrendFile.ID_ANALYSIS, START.AddSeconds(4), TrendFile.Analysis(2000, 4, 100)).Save(m_Folder.File("chain-0001.dat"))
 
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
-            Load(s, trend, InFolder("notes.dat"))
+            Load(s, trend, m_Folder.File("notes.dat"))
             Assert.Equal("The following recording files are incorrect:" & vbCrLf & """notes.dat""" & vbCrLf & vbCrLf & "Do you want to continue anyway?", s.Messages.Single())
             Assert.Equal("0", trend.tbx_NoOfBlocks.Text)
             Assert.False(trend.btn_SaveFile.Enabled)
 
-            Load(s, trend, InFolder("chain.dat"))
+            Load(s, trend, m_Folder.File("chain.dat"))
             Assert.Equal(2, s.Messages.Count)
             Assert.StartsWith("The recording file is incorrect:", s.Messages(1))
             Assert.Equal("0", trend.tbx_NoOfBlocks.Text)
@@ -378,10 +374,6 @@ Public Class DeviceTrendTests
 
 #Region "Helpers"
 
-    Private Function InFolder(ByVal a_Name As String) As String
-        Return IO.Path.Combine(m_Folder, a_Name)
-    End Function
-
     ''' <summary>A records file of a_Blocks analysis blocks two seconds apart, the level rising 1 m a block.</summary>
     Private Function Recording(ByVal a_Name As String, ByVal a_Blocks As Integer) As String
         Dim l_File As New TrendFile()
@@ -389,8 +381,8 @@ Public Class DeviceTrendTests
         For i As Integer = 1 To a_Blocks
             l_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
         Next
-        l_File.Save(InFolder(a_Name))
-        Return InFolder(a_Name)
+        l_File.Save(m_Folder.File(a_Name))
+        Return m_Folder.File(a_Name)
     End Function
 
     Private Shared Function OpenTrend(ByVal s As DtmSession) As CTrendContainer

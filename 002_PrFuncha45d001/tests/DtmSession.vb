@@ -157,3 +157,24 @@ Friend Class DtmSession
     End Sub
 
 End Class
+
+''' <summary>A new folder under the temporary path for a test's files; Dispose deletes it with all it holds.</summary>
+Friend Class TempFolder
+    Implements IDisposable
+
+    Private ReadOnly m_Path As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Path)
+    End Sub
+
+    ''' <summary>The full path of a file in the folder.</summary>
+    Public Function File(ByVal a_Name As String) As String
+        Return IO.Path.Combine(m_Path, a_Name)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(m_Path, True)
+    End Sub
+
+End Class

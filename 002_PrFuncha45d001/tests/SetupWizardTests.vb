@@ -122,32 +122,26 @@ Public Class SetupWizardTests
 
     <Fact>
     Public Sub ConversionSetupComputesATanksTableExportsItAndStoresItOnFinish()
-        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
-        IO.Directory.CreateDirectory(folder)
-        Try
-            Using s As New DtmSession()
-                Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
-                Press(w, "Next")
-                Choose(Row(w, 4), "41")
-                Press(w, "Next")
-                w.TankShape.SelectedIndex = 7
-                Press(w, "Next")
-                Assert.True(w.fgTable.Visible AndAlso w.C1Chart1.Visible)
-                Assert.Equal({5.0, 30000.0}, {CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
+            Press(w, "Next")
+            Choose(Row(w, 4), "41")
+            Press(w, "Next")
+            w.TankShape.SelectedIndex = 7
+            Press(w, "Next")
+            Assert.True(w.fgTable.Visible AndAlso w.C1Chart1.Visible)
+            Assert.Equal({5.0, 30000.0}, {CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
 
-                s.FileNames.Enqueue(IO.Path.Combine(folder, "table.csv"))
-                w.Export.PerformClick()
-                Dim lines() As String = IO.File.ReadAllLines(IO.Path.Combine(folder, "table.csv"))
-                Assert.Equal(31, lines.Length)
-                Assert.Equal("Level;Conversion", lines(0))
-                Assert.Equal(CStr(5.0) & ";" & CStr(30000.0), lines(30))
+            s.FileNames.Enqueue(folder.File("table.csv"))
+            w.Export.PerformClick()
+            Dim lines() As String = IO.File.ReadAllLines(folder.File("table.csv"))
+            Assert.Equal(31, lines.Length)
+            Assert.Equal("Level;Conversion", lines(0))
+            Assert.Equal(CStr(5.0) & ";" & CStr(30000.0), lines(30))
 
-                Press(w, "Next")
-                Assert.Equal({"30", "41", "5", "30000"}, {s.Stored("Table size"), s.Stored("Conversion unit"), s.Stored("L_29"), s.Stored("V_29")})
-            End Using
-        Finally
-            IO.Directory.Delete(folder, True)
-        End Try
+            Press(w, "Next")
+            Assert.Equal({"30", "41", "5", "30000"}, {s.Stored("Table size"), s.Stored("Conversion unit"), s.Stored("L_29"), s.Stored("V_29")})
+        End Using
     End Sub
 
     <Fact>
