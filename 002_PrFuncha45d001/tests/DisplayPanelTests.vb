@@ -8,9 +8,7 @@ Public Class DisplayPanelTests
     Public Sub DiagnosticValuesAfterConnectShowWhatTheDeviceAnsweredRoundedAsTheCodeSays()
         Using s As New DtmSession(False)
             Dim panel As CDiagnostic = CType(s.Open("Diagnostic values"), CDiagnostic)
-            Dim dtmMenu As ToolStripMenuItem = CType(s.Frame.MainMenuStrip.Items(0), ToolStripMenuItem)
-            dtmMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Connect").PerformClick()
-            s.WaitUntil(Function() s.Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+            s.Connect()
             Dim answered As Dictionary(Of String, String) = DeviceAnswers(s)
 
             panel.btnUpdate.PerformClick()

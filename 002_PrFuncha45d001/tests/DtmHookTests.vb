@@ -21,8 +21,7 @@ Public Class DtmHookTests
 
     ''' <summary>Connects and lets the connect run to its end; whether the DTM is online then.</summary>
     Private Shared Function Connect(ByVal s As DtmSession) As Boolean
-        s.Frame.Connect()
-        s.WaitUntil(Function() s.Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+        s.Connect()
         Return Connection(s) IsNot Nothing
     End Function
 

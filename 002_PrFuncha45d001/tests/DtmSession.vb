@@ -30,10 +30,7 @@ Friend Class DtmSession
         m_Timer.Start()
         ' As a DTM that has read its device before: connecting asks no read-once question.
         Frame.Dtm.Store("Device data read").Value = "DATA_READ"
-        If a_Online Then
-            Frame.Connect()
-            WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
-        End If
+        If a_Online Then Connect()
     End Sub
 
     Public ReadOnly Property Device As CTransmitter
@@ -44,12 +41,21 @@ Friend Class DtmSession
 
     ''' <summary>Clicks the function's entry in the DTM's menu and gives the function that opened.</summary>
     Public Function Open(ByVal a_Name As String) As IExternGUIControl
-        For Each l_Item As ToolStripItem In Frame.GuiControl.FunctionMenu
-            If l_Item.Text = a_Name Then l_Item.PerformClick()
-        Next
+        ClickEntry(Frame.GuiControl.FunctionMenu, a_Name)
         Assert.NotNull(Frame.GuiControl.OpenedFunction)
         Return Frame.GuiControl.OpenedFunction
     End Function
+
+    ''' <summary>Clicks Connect in the frame's DTM menu and lets the connect run to its end.</summary>
+    Public Sub Connect()
+        ClickEntry(CType(Frame.MainMenuStrip.Items(0), ToolStripMenuItem).DropDownItems, "Connect")
+        WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+    End Sub
+
+    ''' <summary>Clicks the menu's entry of that text.</summary>
+    Private Shared Sub ClickEntry(ByVal a_Menu As ToolStripItemCollection, ByVal a_Text As String)
+        a_Menu.Cast(Of ToolStripItem)().First(Function(i) i.Text = a_Text).PerformClick()
+    End Sub
 
     ''' <summary>Lets the frame run until the condition holds; fails after the timeout.</summary>
     Public Sub WaitUntil(ByVal a_Condition As Func(Of Boolean), Optional ByVal a_TimeoutMs As Integer = 20000)
