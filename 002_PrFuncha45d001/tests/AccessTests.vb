@@ -156,7 +156,7 @@ Public Class AccessTests
     End Sub
 
     ''' <summary>Clicks into the box and presses the pad's keys (1 to 4).</summary>
-    Private Shared Sub PadKeys(ByVal s As DtmSession, ByVal a_Panel As CPassWord, ByVal a_Box As TextBox, ByVal a_Keys As String)
+    Friend Shared Sub PadKeys(ByVal s As DtmSession, ByVal a_Panel As CPassWord, ByVal a_Box As TextBox, ByVal a_Keys As String)
         a_Box.Focus()
         s.WaitUntil(Function() a_Box.Focused)
         For Each l_Key As Char In a_Keys

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
 
 ''' <summary>
 ''' The functions that move data blocks with the device (HART block transfer) and files: error records,
@@ -11,7 +10,7 @@ Public Class BlockJobsTests
     <Fact>
     Public Sub ErrorRecordsListTheDeviceLogAndClearItWithServiceAccess()
         Using s As New DtmSession()
-            LogIn(s, 2, 1)
+            LogIn(s, 2, "222222")
             Dim records As CErrorRecords = CType(s.Open("Error records"), CErrorRecords)
 
             records.btnUpdate.PerformClick()
@@ -106,11 +105,11 @@ Public Class BlockJobsTests
             Assert.Equal("Ready", CStr(records.FG.Rows(1)(2)))
 
             ' Changing the password logs the device in as supervisor again, while the DTM keeps service access.
-            LogIn(s, 2, 1)
+            LogIn(s, 2, "222222")
             Dim change As CPassWord = CType(s.Open("Change password"), CPassWord)
             change.ComboBox1.SelectedIndex = 0
             For Each l_Box As TextBox In {change.txtEnterPassword, change.txtNewPassword, change.txtConfirmPassword}
-                PressKey(s, change, l_Box, 0)
+                AccessTests.PadKeys(s, change, l_Box, "111111")
             Next
             s.WaitUntil(Function() s.Messages.Contains(change.Translator.GetEntry("msg_NewPasswordAccepted")))
             records = CType(s.Open("Error records"), CErrorRecords)
@@ -154,25 +153,15 @@ Public Class BlockJobsTests
     End Sub
 
     ''' <summary>
-    ''' Logs in through the DTM's log-in function at a level, the password entered with the pad's key
-    ''' (0..3); the frame's user (user level 2, as --userlevel 2 gives it) is offered service and master.
+    ''' Logs in through the DTM's log-in function at a level, the password entered with the pad's keys
+    ''' (1 to 4); the frame's user (user level 2, as --userlevel 2 gives it) is offered service and master.
     ''' </summary>
-    Private Shared Sub LogIn(ByVal s As DtmSession, ByVal a_Level As Integer, ByVal a_Key As Integer)
+    Private Shared Sub LogIn(ByVal s As DtmSession, ByVal a_Level As Integer, ByVal a_Keys As String)
         s.Frame.Dtm.Environment.UserLevel = 2
         Dim login As CPassWord = CType(s.Open("Log in and log out"), CPassWord)
         login.ComboBox1.SelectedIndex = a_Level
-        PressKey(s, login, login.txtEnterPassword, a_Key)
+        AccessTests.PadKeys(s, login, login.txtEnterPassword, a_Keys)
         s.WaitUntil(Function() s.Stored("Access level") = CStr(a_Level))
-    End Sub
-
-    ''' <summary>Enters six digits into the password box with the pad's key.</summary>
-    Private Shared Sub PressKey(ByVal s As DtmSession, ByVal a_Panel As CPassWord, ByVal a_Box As TextBox, ByVal a_Key As Integer)
-        a_Box.Focus()
-        s.WaitUntil(Function() a_Box.Focused)
-        Dim l_OnClick As MethodInfo = GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-        For i As Integer = 1 To 6
-            l_OnClick.Invoke(a_Panel.PanelButtons.Controls(a_Key), {EventArgs.Empty})
-        Next
     End Sub
 
     ''' <summary>Exports through the export and import wizard, with the empty spectrum read from the device; the wizard ends at its first step.</summary>
