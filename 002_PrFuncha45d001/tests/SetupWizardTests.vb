@@ -34,6 +34,17 @@ Public Class SetupWizardTests
         Return l_Results.ToArray()
     End Function
 
+    ''' <summary>Through the installation setup with the tank height 12 and its other values as they are, answering its last step's question with a_Answer.</summary>
+    Private Shared Sub InstallTankHeight12(ByVal s As DtmSession, ByVal w As IExternGUIControl, ByVal a_Answer As DialogResult)
+        Press(w, "Next")
+        Row(w, 1).TextBox1.Text = "12"
+        For i As Integer = 1 To 6
+            Press(w, "Next")
+        Next
+        s.Answers.Enqueue(a_Answer)
+        Press(w, "Next")
+    End Sub
+
     <Fact>
     Public Sub InstallationSetupWritesItsSevenValuesToTheDevice()
         Using s As New DtmSession()
@@ -172,13 +183,7 @@ Public Class SetupWizardTests
             Dim w As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
             Press(w, "Next")
             Dim installation As CMethodInstallationSetup = DtmSession.Find(Of CMethodInstallationSetup)(w)
-            Press(installation, "Next")
-            Row(installation, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(installation, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.Yes)
-            Press(installation, "Next")
+            InstallTankHeight12(s, installation, DialogResult.Yes)
             s.WaitUntil(Function() installation.IsDisposed)
             Assert.Equal("12", s.DeviceValue("Var.TankHeight"))
 
@@ -269,13 +274,7 @@ Public Class SetupWizardTests
             Dim complete As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
             Press(complete, "Next")
             Dim installation As CMethodInstallationSetup = DtmSession.Find(Of CMethodInstallationSetup)(complete)
-            Press(installation, "Next")
-            Row(installation, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(installation, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.No)
-            Press(installation, "Next")
+            InstallTankHeight12(s, installation, DialogResult.No)
             Assert.Equal("12", s.Stored("Tank height"))
             Press(complete, "Cancel")
             Assert.Equal("10", s.Stored("Tank height"))
@@ -369,13 +368,7 @@ Public Class SetupWizardTests
             Assert.Equal({notConnected, notConnected}, s.Messages)
 
             Dim w As IExternGUIControl = s.Open("Installation setup")
-            Press(w, "Next")
-            Row(w, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(w, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.No)
-            Press(w, "Next")
+            InstallTankHeight12(s, w, DialogResult.No)
             Assert.Equal(CType(w, CMethodInstallationSetup).Translator.GetEntry("msg_DataStoredInDBOnly"), s.Messages(2))
             Assert.Equal("12", s.Stored("Tank height"))
             Assert.False(DtmSession.Button(w, "Next").Enabled)
