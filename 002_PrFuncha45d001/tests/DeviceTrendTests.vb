@@ -93,19 +93,8 @@ Public Class DeviceTrendTests
     <Fact>
     Public Sub LoadsARecordsFileOrAChainOfThem()
         Dim l_File As String = Recording("five.dat", 5)
-        Dim l_Start As Date = START
-        Dim l_First As New TrendFile()
-        l_First.Settings(l_Start)
-        For i As Integer = 1 To 3
-            l_First.Block(TrendFile.ID_ANALYSIS, l_Start.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
-        Next
-        l_First.Link("chain-0001.dat").Save(m_Folder.File("chain.dat"))
-        Dim l_Second As New TrendFile()
-        l_Second.Link("chain.dat").Settings(l_Start)
-        For i As Integer = 4 To 5
-            l_Second.Block(TrendFile.ID_ANALYSIS, l_Start.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
-        Next
-        l_Second.Save(m_Folder.File("chain-0001.dat"))
+        Rising(New TrendFile().Settings(START), 1, 3).Link("chain-0001.dat").Save(m_Folder.File("chain.dat"))
+        Rising(New TrendFile().Link("chain.dat").Settings(START), 4, 5).Save(m_Folder.File("chain-0001.dat"))
 
         Using s As New DtmSession(False)
             Dim trend As CTrendContainer = OpenTrend(s)
@@ -121,7 +110,7 @@ Public Class DeviceTrendTests
             Load(s, trend, m_Folder.File("chain-0001.dat"))
             Assert.Equal("5", trend.tbx_NoOfBlocks.Text)
             Assert.Equal({1000.0F, 2000.0F, 3000.0F, 4000.0F, 5000.0F}, Enumerable.Range(0, 5).Select(Function(i) trend.GetNumericalData(i).valLevel))
-            Assert.Equal(l_Start.AddSeconds(10), trend.GetTimeStamp(4))
+            Assert.Equal(START.AddSeconds(10), trend.GetTimeStamp(4))
             Assert.Empty(s.Messages)
         End Using
     End Sub
@@ -376,13 +365,16 @@ Public Class DeviceTrendTests
 
     ''' <summary>A records file of a_Blocks analysis blocks two seconds apart, the level rising 1 m a block.</summary>
     Private Function Recording(ByVal a_Name As String, ByVal a_Blocks As Integer) As String
-        Dim l_File As New TrendFile()
-        l_File.Settings(START)
-        For i As Integer = 1 To a_Blocks
-            l_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
-        Next
-        l_File.Save(m_Folder.File(a_Name))
+        Rising(New TrendFile().Settings(START), 1, a_Blocks).Save(m_Folder.File(a_Name))
         Return m_Folder.File(a_Name)
+    End Function
+
+    ''' <summary>Adds analysis blocks a_From to a_To: block i comes 2 i seconds after START, at level i m.</summary>
+    Private Shared Function Rising(ByVal a_File As TrendFile, ByVal a_From As Integer, ByVal a_To As Integer) As TrendFile
+        For i As Integer = a_From To a_To
+            a_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(2 * i), TrendFile.Analysis(1000 * i, 4 + i, 100))
+        Next
+        Return a_File
     End Function
 
     Private Shared Function OpenTrend(ByVal s As DtmSession) As CTrendContainer
