@@ -533,16 +533,12 @@ Namespace C1.Win.C1Chart
             m_Chart = chart
         End Sub
 
-        Private Sub SetIf(Of T)(ByRef field As T, ByVal value As T)
-            If Differs(field, value) Then m_Chart.Touch()
-        End Sub
-
         Public Property BackColor() As Color
             Get
                 Return m_BackColor
             End Get
             Set(ByVal value As Color)
-                SetIf(m_BackColor, value)
+                If Differs(m_BackColor, value) Then m_Chart.Touch()
             End Set
         End Property
         ''' <summary>The colour of the hatch pattern.</summary>
@@ -551,7 +547,7 @@ Namespace C1.Win.C1Chart
                 Return m_ForeColor
             End Get
             Set(ByVal value As Color)
-                SetIf(m_ForeColor, value)
+                If Differs(m_ForeColor, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property NearExtent() As Double
@@ -559,7 +555,7 @@ Namespace C1.Win.C1Chart
                 Return m_Extents(0)
             End Get
             Set(ByVal value As Double)
-                SetIf(m_Extents(0), value)
+                If Differs(m_Extents(0), value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property FarExtent() As Double
@@ -567,7 +563,7 @@ Namespace C1.Win.C1Chart
                 Return m_Extents(1)
             End Get
             Set(ByVal value As Double)
-                SetIf(m_Extents(1), value)
+                If Differs(m_Extents(1), value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property LowerExtent() As Double
@@ -575,7 +571,7 @@ Namespace C1.Win.C1Chart
                 Return m_Extents(2)
             End Get
             Set(ByVal value As Double)
-                SetIf(m_Extents(2), value)
+                If Differs(m_Extents(2), value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property UpperExtent() As Double
@@ -583,7 +579,7 @@ Namespace C1.Win.C1Chart
                 Return m_Extents(3)
             End Get
             Set(ByVal value As Double)
-                SetIf(m_Extents(3), value)
+                If Differs(m_Extents(3), value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property Shape() As AlarmZoneShapeEnum
@@ -591,7 +587,7 @@ Namespace C1.Win.C1Chart
                 Return m_Shape
             End Get
             Set(ByVal value As AlarmZoneShapeEnum)
-                SetIf(m_Shape, value)
+                If Differs(m_Shape, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property PatternVisible() As Boolean
@@ -599,7 +595,7 @@ Namespace C1.Win.C1Chart
                 Return m_PatternVisible
             End Get
             Set(ByVal value As Boolean)
-                SetIf(m_PatternVisible, value)
+                If Differs(m_PatternVisible, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property PatternStyle() As Drawing2D.HatchStyle
@@ -607,7 +603,7 @@ Namespace C1.Win.C1Chart
                 Return m_PatternStyle
             End Get
             Set(ByVal value As Drawing2D.HatchStyle)
-                SetIf(m_PatternStyle, value)
+                If Differs(m_PatternStyle, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property Visible() As Boolean
@@ -615,7 +611,7 @@ Namespace C1.Win.C1Chart
                 Return m_Visible
             End Get
             Set(ByVal value As Boolean)
-                SetIf(m_Visible, value)
+                If Differs(m_Visible, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property Name() As String
@@ -789,16 +785,12 @@ Namespace C1.Win.C1Chart
             m_Data = New AttachMethodData(chart)
         End Sub
 
-        Private Sub SetIf(Of T)(ByRef field As T, ByVal value As T)
-            If Differs(field, value) Then m_Chart.Touch()
-        End Sub
-
         Public Property Text() As String
             Get
                 Return m_Text
             End Get
             Set(ByVal value As String)
-                SetIf(m_Text, If(value, ""))
+                If Differs(m_Text, If(value, "")) Then m_Chart.Touch()
             End Set
         End Property
         Public Property TooltipText() As String
@@ -814,7 +806,7 @@ Namespace C1.Win.C1Chart
                 Return m_Visible
             End Get
             Set(ByVal value As Boolean)
-                SetIf(m_Visible, value)
+                If Differs(m_Visible, value) Then m_Chart.Touch()
             End Set
         End Property
         Public ReadOnly Property Style() As Style
@@ -827,7 +819,7 @@ Namespace C1.Win.C1Chart
                 Return m_AttachMethod
             End Get
             Set(ByVal value As AttachMethodEnum)
-                SetIf(m_AttachMethod, value)
+                If Differs(m_AttachMethod, value) Then m_Chart.Touch()
             End Set
         End Property
         Public ReadOnly Property AttachMethodData() As AttachMethodData
@@ -849,7 +841,7 @@ Namespace C1.Win.C1Chart
                 Return m_Offset
             End Get
             Set(ByVal value As Integer)
-                SetIf(m_Offset, value)
+                If Differs(m_Offset, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property Compass() As LabelCompassEnum
@@ -857,7 +849,7 @@ Namespace C1.Win.C1Chart
                 Return m_Compass
             End Get
             Set(ByVal value As LabelCompassEnum)
-                SetIf(m_Compass, value)
+                If Differs(m_Compass, value) Then m_Chart.Touch()
             End Set
         End Property
     End Class
@@ -871,17 +863,13 @@ Namespace C1.Win.C1Chart
             m_Chart = chart
         End Sub
 
-        Private Sub SetIf(Of T)(ByRef field As T, ByVal value As T)
-            If Differs(field, value) Then m_Chart.Touch()
-        End Sub
-
         ''' <summary>Pixel X for Coordinate.</summary>
         Public Property X() As Double
             Get
                 Return m_X
             End Get
             Set(ByVal value As Double)
-                SetIf(m_X, value)
+                If Differs(m_X, value) Then m_Chart.Touch()
             End Set
         End Property
         ''' <summary>Pixel Y for Coordinate, data Y for DataIndexY.</summary>
@@ -890,7 +878,7 @@ Namespace C1.Win.C1Chart
                 Return m_Y
             End Get
             Set(ByVal value As Double)
-                SetIf(m_Y, value)
+                If Differs(m_Y, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property GroupIndex() As Integer
@@ -898,7 +886,7 @@ Namespace C1.Win.C1Chart
                 Return m_GroupIndex
             End Get
             Set(ByVal value As Integer)
-                SetIf(m_GroupIndex, value)
+                If Differs(m_GroupIndex, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property SeriesIndex() As Integer
@@ -906,7 +894,7 @@ Namespace C1.Win.C1Chart
                 Return m_SeriesIndex
             End Get
             Set(ByVal value As Integer)
-                SetIf(m_SeriesIndex, value)
+                If Differs(m_SeriesIndex, value) Then m_Chart.Touch()
             End Set
         End Property
         Public Property PointIndex() As Integer
@@ -914,7 +902,7 @@ Namespace C1.Win.C1Chart
                 Return m_PointIndex
             End Get
             Set(ByVal value As Integer)
-                SetIf(m_PointIndex, value)
+                If Differs(m_PointIndex, value) Then m_Chart.Touch()
             End Set
         End Property
     End Class
