@@ -217,8 +217,7 @@ namespace JALDETO.DtmMainPrototypes
                     continue;
                 CFunctionArgument p = Store[name];
                 CheckRange(p);
-                const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
-                args[i].ParameterFlags = (args[i].ParameterFlags & ~hostFlags) | (p.ParameterFlags & hostFlags);
+                args[i].ParameterFlags = WithHostFlags(args[i].ParameterFlags, p);
             }
         }
 
@@ -434,7 +433,6 @@ namespace JALDETO.DtmMainPrototypes
                     p.Value = text;
                 m_touched.Add(p.Name);
             }
-            const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
             foreach (string name in m_touched)
             {
                 CFunctionArgument p = Store[name];
@@ -449,7 +447,7 @@ namespace JALDETO.DtmMainPrototypes
                         open.Range = p.Range;
                         open.DefaultValue = p.DefaultValue;
                         open.TreeItemFlags = p.TreeItemFlags;
-                        open.ParameterFlags = (open.ParameterFlags & ~hostFlags) | (p.ParameterFlags & hostFlags);
+                        open.ParameterFlags = WithHostFlags(open.ParameterFlags, p);
                     }
             }
             m_touched.Clear();
@@ -462,6 +460,13 @@ namespace JALDETO.DtmMainPrototypes
                 if (p.CommunicationItem == item)
                     return p.Value;
             return null;
+        }
+
+        /// <summary>An argument's flags with the store's modified and invalid flags of its parameter; its other flags are its own.</summary>
+        private static TParameterFlags WithHostFlags(TParameterFlags own, CFunctionArgument p)
+        {
+            const TParameterFlags hostFlags = TParameterFlags.modified | TParameterFlags.invalid;
+            return (own & ~hostFlags) | (p.ParameterFlags & hostFlags);
         }
 
         private static void CheckRange(CFunctionArgument p)
