@@ -61,11 +61,7 @@ Public Class AccessTests
     <Fact>
     Public Sub ChangesThePasswordThroughTheMenu()
         Using s As New DtmSession()
-            Dim pw As CPassWord = CType(s.Open("Change password"), CPassWord)
-            pw.ComboBox1.SelectedIndex = 0
-            PadKeys(s, pw, pw.txtEnterPassword, "111111")
-            PadKeys(s, pw, pw.txtNewPassword, "432143")
-            PadKeys(s, pw, pw.txtConfirmPassword, "432143")
+            Dim pw As CPassWord = ChangePassword(s, "111111", "432143", "432143")
             s.WaitUntil(Function() s.Messages.Count = 2)
 
             Assert.Equal({pw.Translator.GetEntry("msg_PasswordsAreSame"), pw.Translator.GetEntry("msg_NewPasswordAccepted")}, s.Messages)
@@ -77,11 +73,7 @@ Public Class AccessTests
     <Fact>
     Public Sub ChangePasswordRestartsOnAMismatchAndDeactivatesWithNo()
         Using s As New DtmSession()
-            Dim pw As CPassWord = CType(s.Open("Change password"), CPassWord)
-            pw.ComboBox1.SelectedIndex = 0
-            PadKeys(s, pw, pw.txtEnterPassword, "111111")
-            PadKeys(s, pw, pw.txtNewPassword, "432143")
-            PadKeys(s, pw, pw.txtConfirmPassword, "432144")
+            Dim pw As CPassWord = ChangePassword(s, "111111", "432143", "432144")
             Assert.Equal(pw.Translator.GetEntry("msg_PasswordsAreNotSame"), Assert.Single(s.Messages))
             Assert.Equal("", pw.txtEnterPassword.Text)
             Assert.False(pw.txtConfirmPassword.Visible)
@@ -116,11 +108,7 @@ Public Class AccessTests
             Assert.Equal("0", s.Stored("Access level"))
             Assert.Equal("", pw.txtEnterPassword.Text)
 
-            pw = CType(s.Open("Change password"), CPassWord)
-            pw.ComboBox1.SelectedIndex = 0
-            PadKeys(s, pw, pw.txtEnterPassword, "222222")
-            PadKeys(s, pw, pw.txtNewPassword, "432143")
-            PadKeys(s, pw, pw.txtConfirmPassword, "432143")
+            pw = ChangePassword(s, "222222", "432143", "432143")
             s.WaitUntil(Function() s.Messages.Count = 3)
             Assert.Equal(pw.Translator.GetEntry("msg_IncorrectPassword"), s.Messages(2))
             Assert.Equal(CTransmitter.RC_ACCESS_DENIED, Supervisor(s, 3662))
@@ -163,6 +151,16 @@ Public Class AccessTests
             DtmSession.Click(a_Panel.PanelButtons.Controls(CInt(CStr(l_Key)) - 1))
         Next
     End Sub
+
+    ''' <summary>Opens the password change and enters the current, the new and the confirmed password with the pad's keys.</summary>
+    Friend Shared Function ChangePassword(ByVal s As DtmSession, ByVal a_Current As String, ByVal a_New As String, ByVal a_Confirmed As String) As CPassWord
+        Dim l_Panel As CPassWord = CType(s.Open("Change password"), CPassWord)
+        l_Panel.ComboBox1.SelectedIndex = 0
+        PadKeys(s, l_Panel, l_Panel.txtEnterPassword, a_Current)
+        PadKeys(s, l_Panel, l_Panel.txtNewPassword, a_New)
+        PadKeys(s, l_Panel, l_Panel.txtConfirmPassword, a_Confirmed)
+        Return l_Panel
+    End Function
 
     ''' <summary>The device's answer to a supervisor log-in with this code.</summary>
     Private Shared Function Supervisor(ByVal s As DtmSession, ByVal a_Code As Integer) As Byte

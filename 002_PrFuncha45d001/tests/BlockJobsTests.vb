@@ -106,11 +106,7 @@ Public Class BlockJobsTests
 
             ' Changing the password logs the device in as supervisor again, while the DTM keeps service access.
             LogIn(s, 2, "222222")
-            Dim change As CPassWord = CType(s.Open("Change password"), CPassWord)
-            change.ComboBox1.SelectedIndex = 0
-            For Each l_Box As TextBox In {change.txtEnterPassword, change.txtNewPassword, change.txtConfirmPassword}
-                AccessTests.PadKeys(s, change, l_Box, "111111")
-            Next
+            Dim change As CPassWord = AccessTests.ChangePassword(s, "111111", "111111", "111111")
             s.WaitUntil(Function() s.Messages.Contains(change.Translator.GetEntry("msg_NewPasswordAccepted")))
             records = CType(s.Open("Error records"), CErrorRecords)
             s.Answers.Enqueue(DialogResult.Yes)
