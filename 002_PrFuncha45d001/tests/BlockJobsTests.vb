@@ -1,7 +1,5 @@
 Imports System.IO
 Imports System.Linq
-Imports System.Reflection
-Imports JALDETO.GUI.Controls
 
 ''' <summary>
 ''' The functions that move data blocks with the device (HART block transfer) and files: error records,
@@ -12,7 +10,7 @@ Public Class BlockJobsTests
     <Fact>
     Public Sub ErrorRecordsListTheDeviceLogAndClearItWithServiceAccess()
         Using s As New DtmSession()
-            LogIn(s, 2, 1)
+            LogIn(s, 2, "222222")
             Dim records As CErrorRecords = CType(s.Open("Error records"), CErrorRecords)
 
             records.btnUpdate.PerformClick()
@@ -53,7 +51,7 @@ Public Class BlockJobsTests
             s.Answers.Enqueue(DialogResult.Yes)
             es.btnDownload.PerformClick()
             s.WaitUntil(Function() s.Messages.Contains(es.Translator.GetEntry("msg_ES_Downloaded")))
-            s.WaitUntil(Function() DeviceValue(s, "Var.ESEnable") = "1")
+            s.WaitUntil(Function() s.DeviceValue("Var.ESEnable") = "1")
 
             s.Answers.Enqueue(DialogResult.Yes)
             es.btnUpload.PerformClick()
@@ -64,41 +62,36 @@ Public Class BlockJobsTests
 
     <Fact>
     Public Sub ConfigurationExportedWithTheEmptySpectrumImportsBackTheSameValues()
-        Dim folder As String = NewFolder()
-        Try
-            Using s As New DtmSession()
-                Dim file As String = Path.Combine(folder, "tank.cfg")
-                Dim es As CUpDownEmptySpectrum = CType(s.Open("Empty spectrum upload and download"), CUpDownEmptySpectrum)
-                s.Answers.Enqueue(DialogResult.Yes)
-                es.btnUpload.PerformClick()
-                s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "")
-                Dim spectrum As String = s.Stored("Empty spectrum data")
-                Dim values As Dictionary(Of String, String) = ConfigurationValues(s)
-                Export(s, file, "round trip")
-                Assert.Equal("RADAR  DATA 1.00round trip", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(file), 0, 26))
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim file As String = folder.File("tank.cfg")
+            Dim es As CUpDownEmptySpectrum = CType(s.Open("Empty spectrum upload and download"), CUpDownEmptySpectrum)
+            s.Answers.Enqueue(DialogResult.Yes)
+            es.btnUpload.PerformClick()
+            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "")
+            Dim spectrum As String = s.Stored("Empty spectrum data")
+            Dim values As Dictionary(Of String, String) = ConfigurationValues(s)
+            Export(s, file, "round trip")
+            Assert.Equal("RADAR  DATA 1.00round trip", Text.Encoding.ASCII.GetString(IO.File.ReadAllBytes(file), 0, 26))
 
-                s.Frame.Dtm.Store("Tag").Value = "OTHER"
-                s.Frame.Dtm.Store("Tank height").Value = "21.5"
-                s.Frame.Dtm.Store("Length unit").Value = "49"
-                s.Frame.Dtm.Store("L_1").Value = "7.5"
-                s.Frame.Dtm.Store("Empty spectrum data").Value = ""
-                Dim wizard As CExportImport_3 = StartImport(s, file)
-                wizard.cbConfigData.Checked = True
-                wizard.cbConversionData.Checked = True
-                wizard.cbEmptySpectrum.Checked = True
-                Click(wizard, "Next")
-                Assert.Equal("round trip", wizard.txtFileComment.Text.Trim())
-                Click(wizard, "Next")
+            s.Frame.Dtm.Store("Tag").Value = "OTHER"
+            s.Frame.Dtm.Store("Tank height").Value = "21.5"
+            s.Frame.Dtm.Store("Length unit").Value = "49"
+            s.Frame.Dtm.Store("L_1").Value = "7.5"
+            s.Frame.Dtm.Store("Empty spectrum data").Value = ""
+            Dim wizard As CExportImport_3 = StartImport(s, file)
+            wizard.cbConfigData.Checked = True
+            wizard.cbConversionData.Checked = True
+            wizard.cbEmptySpectrum.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal("round trip", wizard.txtFileComment.Text.Trim())
+            DtmSession.Button(wizard, "Next").PerformClick()
 
-                For Each l_Value In values
-                    Assert.True(SameValue(l_Value.Value, s.Stored(l_Value.Key)), l_Value.Key & ": " & l_Value.Value & " <> " & s.Stored(l_Value.Key))
-                Next
-                ' The spectrum read from the device on export; the file keeps no source and type (import gives 0 and 1).
-                Assert.Equal(spectrum.Remove(4, 4), s.Stored("Empty spectrum data").Remove(4, 4))
-            End Using
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+            For Each l_Value In values
+                Assert.True(SameValue(l_Value.Value, s.Stored(l_Value.Key)), l_Value.Key & ": " & l_Value.Value & " <> " & s.Stored(l_Value.Key))
+            Next
+            ' The spectrum read from the device on export; the file keeps no source and type (import gives 0 and 1).
+            Assert.Equal(spectrum.Remove(4, 4), s.Stored("Empty spectrum data").Remove(4, 4))
+        End Using
     End Sub
 
     <Fact>
@@ -112,12 +105,8 @@ Public Class BlockJobsTests
             Assert.Equal("Ready", CStr(records.FG.Rows(1)(2)))
 
             ' Changing the password logs the device in as supervisor again, while the DTM keeps service access.
-            LogIn(s, 2, 1)
-            Dim change As CPassWord = CType(s.Open("Change password"), CPassWord)
-            change.ComboBox1.SelectedIndex = 0
-            For Each l_Box As TextBox In {change.txtEnterPassword, change.txtNewPassword, change.txtConfirmPassword}
-                PressKey(s, change, l_Box, 0)
-            Next
+            LogIn(s, 2, "222222")
+            Dim change As CPassWord = AccessTests.ChangePassword(s, "111111", "111111", "111111")
             s.WaitUntil(Function() s.Messages.Contains(change.Translator.GetEntry("msg_NewPasswordAccepted")))
             records = CType(s.Open("Error records"), CErrorRecords)
             s.Answers.Enqueue(DialogResult.Yes)
@@ -129,61 +118,46 @@ Public Class BlockJobsTests
 
     <Fact>
     Public Sub ImportLeavesOutThePartsNotSelected()
-        Dim folder As String = NewFolder()
-        Try
-            Using s As New DtmSession()
-                Dim file As String = Path.Combine(folder, "tank.dat")
-                Export(s, file, "")
-                Dim level As String = s.Stored("L_1")
-                s.Frame.Dtm.Store("Tank height").Value = "21.5"
-                s.Frame.Dtm.Store("L_1").Value = "7.5"
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim file As String = folder.File("tank.dat")
+            Export(s, file, "")
+            Dim level As String = s.Stored("L_1")
+            s.Frame.Dtm.Store("Tank height").Value = "21.5"
+            s.Frame.Dtm.Store("L_1").Value = "7.5"
 
-                Dim wizard As CExportImport_3 = StartImport(s, file)
-                Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
-                Assert.False(wizard.cbServiceData.Enabled OrElse wizard.cbCalibData.Enabled)
-                Assert.True(wizard.txtEnterPassword.Visible)
-                Click(wizard, "Next")
-                Assert.Equal(wizard.Translator.GetEntry("ExpImp_PleaseSelectData"), s.Messages.Last())
-                Assert.True(wizard.pnl_Step1.Visible)
+            Dim wizard As CExportImport_3 = StartImport(s, file)
+            Assert.True(wizard.cbEmptySpectrum.Visible AndAlso wizard.cbEmptySpectrum.Enabled)
+            Assert.False(wizard.cbServiceData.Enabled OrElse wizard.cbCalibData.Enabled)
+            Assert.True(wizard.txtEnterPassword.Visible)
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal(wizard.Translator.GetEntry("ExpImp_PleaseSelectData"), s.Messages.Last())
+            Assert.True(wizard.pnl_Step1.Visible)
 
-                wizard.cbConfigData.Checked = True
-                Click(wizard, "Next")
-                Click(wizard, "Back")
-                Assert.True(wizard.pnl_Step1.Visible)
-                wizard.cbConfigData.Checked = False
-                wizard.cbConversionData.Checked = True
-                Click(wizard, "Next")
-                Click(wizard, "Next")
+            wizard.cbConfigData.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Back").PerformClick()
+            Assert.True(wizard.pnl_Step1.Visible)
+            wizard.cbConfigData.Checked = False
+            wizard.cbConversionData.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Next").PerformClick()
 
-                Assert.Equal(level, s.Stored("L_1"))
-                Assert.Equal("21.5", s.Stored("Tank height"))
-                Assert.Equal("", s.Stored("Empty spectrum data"))
-            End Using
-        Finally
-            Directory.Delete(folder, True)
-        End Try
+            Assert.Equal(level, s.Stored("L_1"))
+            Assert.Equal("21.5", s.Stored("Tank height"))
+            Assert.Equal("", s.Stored("Empty spectrum data"))
+        End Using
     End Sub
 
     ''' <summary>
-    ''' Logs in through the DTM's log-in function at a level, the password entered with the pad's key
-    ''' (0..3); the frame's user (user level 2, as --userlevel 2 gives it) is offered service and master.
+    ''' Logs in through the DTM's log-in function at a level, the password entered with the pad's keys
+    ''' (1 to 4); the frame's user (user level 2, as --userlevel 2 gives it) is offered service and master.
     ''' </summary>
-    Private Shared Sub LogIn(ByVal s As DtmSession, ByVal a_Level As Integer, ByVal a_Key As Integer)
+    Private Shared Sub LogIn(ByVal s As DtmSession, ByVal a_Level As Integer, ByVal a_Keys As String)
         s.Frame.Dtm.Environment.UserLevel = 2
         Dim login As CPassWord = CType(s.Open("Log in and log out"), CPassWord)
         login.ComboBox1.SelectedIndex = a_Level
-        PressKey(s, login, login.txtEnterPassword, a_Key)
+        AccessTests.PadKeys(s, login, login.txtEnterPassword, a_Keys)
         s.WaitUntil(Function() s.Stored("Access level") = CStr(a_Level))
-    End Sub
-
-    ''' <summary>Enters six digits into the password box with the pad's key.</summary>
-    Private Shared Sub PressKey(ByVal s As DtmSession, ByVal a_Panel As CPassWord, ByVal a_Box As TextBox, ByVal a_Key As Integer)
-        a_Box.Focus()
-        s.WaitUntil(Function() a_Box.Focused)
-        Dim l_OnClick As MethodInfo = GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance)
-        For i As Integer = 1 To 6
-            l_OnClick.Invoke(a_Panel.PanelButtons.Controls(a_Key), {EventArgs.Empty})
-        Next
     End Sub
 
     ''' <summary>Exports through the export and import wizard, with the empty spectrum read from the device; the wizard ends at its first step.</summary>
@@ -192,10 +166,10 @@ Public Class BlockJobsTests
         wizard.rbActionExport.Checked = True
         wizard.cbxExportES.Checked = True
         s.FileNames.Enqueue(a_File)
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         s.WaitUntil(Function() wizard.pnl_Step2.Visible)
         wizard.txtFileComment.Text = a_Comment
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         Assert.True(File.Exists(a_File))
         Assert.Equal(0, wizard.State)
     End Sub
@@ -204,14 +178,10 @@ Public Class BlockJobsTests
     Private Shared Function StartImport(ByVal s As DtmSession, ByVal a_File As String) As CExportImport_3
         Dim wizard As CExportImport_3 = CType(s.Open("Configuration export and import"), CExportImport_3)
         s.FileNames.Enqueue(a_File)
-        Click(wizard, "Next")
+        DtmSession.Button(wizard, "Next").PerformClick()
         Assert.True(wizard.pnl_Step1.Visible)
         Return wizard
     End Function
-
-    Private Shared Sub Click(ByVal a_Wizard As CExportImport_3, ByVal a_Tag As String)
-        DtmSession.Find(Of CJaldetoButton)(a_Wizard, Function(b) CStr(b.Tag) = a_Tag).PerformClick()
-    End Sub
 
     ''' <summary>The store's values of the parameters the configuration and conversion parts of a file hold.</summary>
     Private Shared Function ConfigurationValues(ByVal s As DtmSession) As Dictionary(Of String, String)
@@ -230,18 +200,6 @@ Public Class BlockJobsTests
         Return Double.TryParse(a_Expected, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Expected) AndAlso
             Double.TryParse(a_Actual, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, l_Actual) AndAlso
             CSng(l_Expected) = CSng(l_Actual)
-    End Function
-
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
-    Private Shared Function NewFolder() As String
-        Dim l_Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
-        Directory.CreateDirectory(l_Folder)
-        Return l_Folder
     End Function
 
 End Class

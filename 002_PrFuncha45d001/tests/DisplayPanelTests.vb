@@ -8,20 +8,18 @@ Public Class DisplayPanelTests
     Public Sub DiagnosticValuesAfterConnectShowWhatTheDeviceAnsweredRoundedAsTheCodeSays()
         Using s As New DtmSession(False)
             Dim panel As CDiagnostic = CType(s.Open("Diagnostic values"), CDiagnostic)
-            Dim dtmMenu As ToolStripMenuItem = CType(s.Frame.MainMenuStrip.Items(0), ToolStripMenuItem)
-            dtmMenu.DropDownItems.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Connect").PerformClick()
-            s.WaitUntil(Function() s.Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+            s.Connect()
             Dim answered As Dictionary(Of String, String) = DeviceAnswers(s)
 
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 10)
 
-            Assert.Equal(Device(s, "Var.OperatingHours"), Shown(panel, 0))
+            Assert.Equal(s.DeviceValue("Var.OperatingHours"), Shown(panel, 0))
             Assert.Equal(Rounded(answered("Var.Temperature"), 1), Shown(panel, 1))
             Assert.Equal(Rounded(answered("Var.Level"), 3), Shown(panel, 2))
             Assert.Equal(CStr(Number(answered("Var.SNR"))), Shown(panel, 3))
             Assert.Equal(Rounded(answered("Cmd2.LoopCurrent"), 3), Shown(panel, 5))
-            Assert.Equal(Rounded(Device(s, "Var.Reflection"), 2), Shown(panel, 8))
+            Assert.Equal(Rounded(s.DeviceValue("Var.Reflection"), 2), Shown(panel, 8))
         End Using
     End Sub
 
@@ -35,10 +33,10 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 4)
 
-            Assert.Equal(Device(s, "Var.EpsilonR"), Shown(panel, 1))
+            Assert.Equal(s.DeviceValue("Var.EpsilonR"), Shown(panel, 1))
             ' DielectricClassTable: class 1 is "1.9 - 4".
-            Assert.Equal("1", Device(s, "Var.DielectricClass"))
-            Assert.Equal("1.9 - 4", Row(panel, 3).ValueAsText)
+            Assert.Equal("1", s.DeviceValue("Var.DielectricClass"))
+            Assert.Equal("1.9 - 4", DtmSession.Row(panel, 3).ValueAsText)
         End Using
     End Sub
 
@@ -54,12 +52,12 @@ Public Class DisplayPanelTests
             s.WaitUntil(Function() answered.Count = 31)
 
             Assert.Equal("0", Shown(panel, 0))
-            Assert.False(Row(panel, 1).Visible)
-            Assert.Equal(Device(s, "Var.NoSignalCount"), Shown(panel, 2))
+            Assert.False(DtmSession.Row(panel, 1).Visible)
+            Assert.Equal(s.DeviceValue("Var.NoSignalCount"), Shown(panel, 2))
             Assert.Equal("1", Shown(panel, 2))
-            Assert.True(Row(panel, 3).Visible)
-            Assert.Equal(Row(panel, 2).Top + 2, Row(panel, 3).Top)
-            Dim t As Integer = CInt(Device(s, "Var.NoSignalTime"))
+            Assert.True(DtmSession.Row(panel, 3).Visible)
+            Assert.Equal(DtmSession.Row(panel, 2).Top + 2, DtmSession.Row(panel, 3).Top)
+            Dim t As Integer = CInt(s.DeviceValue("Var.NoSignalTime"))
             Assert.Equal(String.Format("{0}D  {1}H  {2}'  {3}'' ", t \ 86400, t Mod 86400 \ 3600, t Mod 3600 \ 60, t Mod 60), Shown(panel, 3))
         End Using
     End Sub
@@ -76,8 +74,8 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 4)
 
-            Assert.Equal(Device(s, "Var.MinAmplitude"), Shown(panel, 0))
-            Assert.Equal(Device(s, "Var.MinPeak"), Shown(panel, 2))
+            Assert.Equal(s.DeviceValue("Var.MinAmplitude"), Shown(panel, 0))
+            Assert.Equal(s.DeviceValue("Var.MinPeak"), Shown(panel, 2))
             Assert.Equal("0.8", Shown(panel, 3))
         End Using
     End Sub
@@ -93,7 +91,7 @@ Public Class DisplayPanelTests
             Dim panel As CUpdateStatus = CType(s.Open("Device status"), CUpdateStatus)
             s.WaitUntil(Function() answered.Count = 6)
             For i As Integer = 0 To 5
-                Assert.Equal(Device(s, status(i, 1)), s.Stored(status(i, 0)))
+                Assert.Equal(s.DeviceValue(status(i, 1)), s.Stored(status(i, 0)))
             Next
             Assert.Equal("1", s.Stored("Peak error status"))
 
@@ -102,7 +100,7 @@ Public Class DisplayPanelTests
             panel.btnUpdate.PerformClick()
             s.WaitUntil(Function() answered.Count = 6)
             For i As Integer = 0 To 5
-                Assert.Equal(Device(s, status(i, 1)), s.Stored(status(i, 0)))
+                Assert.Equal(s.DeviceValue(status(i, 1)), s.Stored(status(i, 0)))
             Next
             Assert.Equal("0", s.Stored("Peak error status"))
         End Using
@@ -153,7 +151,7 @@ Public Class DisplayPanelTests
             s.WaitUntil(Function() answered.ContainsKey("Var.SelfTestResult") AndAlso Not panel.ProgBar.Visible)
 
             Assert.Equal(16.0, panel.ProgBar.Value)
-            Dim result As Integer = CInt(Device(s, "Var.SelfTestResult"))
+            Dim result As Integer = CInt(s.DeviceValue("Var.SelfTestResult"))
             Assert.Equal((result And 2) <> 0, panel.cbxRomErr.Checked)
             Assert.Equal((result And 4) <> 0, panel.cbxRamErr.Checked)
             Assert.True(panel.Enabled)
@@ -171,7 +169,7 @@ Public Class DisplayPanelTests
 
             Dim dielectric As CDielectric = CType(s.Open("Dielectric settings"), CDielectric)
             dielectric.btnUpdate.PerformClick()
-            Assert.Equal("4 - 10", Row(dielectric, 3).ValueAsText)
+            Assert.Equal("4 - 10", DtmSession.Row(dielectric, 3).ValueAsText)
 
             Dim history As CErrorHistory = CType(s.Open("Error history"), CErrorHistory)
             history.btnUpdate.PerformClick()
@@ -225,13 +223,6 @@ Public Class DisplayPanelTests
         Return l_Values
     End Function
 
-    ''' <summary>The device's own value of an item, read now.</summary>
-    Private Shared Function Device(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        Assert.Equal(0, CInt(s.Device.Read(a_Item, l_Value)))
-        Return l_Value
-    End Function
-
     Private Shared Sub Write(ByVal s As DtmSession, ByVal a_Item As String, ByVal a_Value As String)
         Assert.Equal(New Byte() {0}, s.Device.Write({a_Item}, {a_Value}))
     End Sub
@@ -246,12 +237,8 @@ Public Class DisplayPanelTests
         Return CStr(Math.Round(Number(a_Text) * l_Scale) / l_Scale)
     End Function
 
-    Private Shared Function Row(ByVal a_Panel As Control, ByVal a_ArgIndex As Integer) As CParameter
-        Return DtmSession.Find(Of CParameter)(a_Panel, Function(p) p.ArgIndex = a_ArgIndex)
-    End Function
-
-    Private Shared Function Shown(ByVal a_Panel As Control, ByVal a_ArgIndex As Integer) As String
-        Return Row(a_Panel, a_ArgIndex).ValueAsText
+    Private Shared Function Shown(ByVal a_Panel As IExternGUIControl, ByVal a_ArgIndex As Integer) As String
+        Return DtmSession.Row(a_Panel, a_ArgIndex).ValueAsText
     End Function
 
     Private Shared Function Listed(ByVal a_Summary As CSummaryInfo) As String()

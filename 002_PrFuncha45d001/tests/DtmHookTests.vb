@@ -15,20 +15,13 @@ Public Class DtmHookTests
         Return s.Frame.Dtm.Description.Hooks.Find(Function(h) h.Name = a_Hook).Arguments(a_Index).Value
     End Function
 
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        s.Device.Read(a_Item, l_Value)
-        Return l_Value
-    End Function
-
     Private Shared Function Connection(ByVal s As DtmSession) As ICommunication
         Return s.Frame.Dtm.Environment.Communication
     End Function
 
     ''' <summary>Connects and lets the connect run to its end; whether the DTM is online then.</summary>
     Private Shared Function Connect(ByVal s As DtmSession) As Boolean
-        s.Frame.Connect()
-        s.WaitUntil(Function() s.Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+        s.Connect()
         Return Connection(s) IsNot Nothing
     End Function
 
@@ -111,12 +104,12 @@ Public Class DtmHookTests
             s.WaitUntil(Function() s.Messages.Count = 2)
             Assert.Equal(HookText(s, "Fixed current write permission", 3), s.Messages(0))
             Assert.EndsWith(CTransmitter.ResponseText(CTransmitter.RC_WRITE_PROTECTED), s.Messages(1))
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
 
             ' At level 1 the item's level (1) is enough.
             s.Frame.Dtm.Environment.UserLevel = 1
             simulation.btnStart.PerformClick()
-            s.WaitUntil(Function() DeviceValue(s, "Cmd40.FixedCurrent") = "4")
+            s.WaitUntil(Function() s.DeviceValue("Cmd40.FixedCurrent") = "4")
             Assert.Equal(2, s.Messages.Count)
         End Using
     End Sub
@@ -128,13 +121,13 @@ Public Class DtmHookTests
             Dim codes = Write(s, {"Var.TableLevel1", "Var.TableLevel5"}, {"7", "9"})
             Assert.Equal(CTransmitter.RC_SUCCESS, codes("Var.TableLevel1"))
             Assert.Equal(CTransmitter.RC_WRITE_PROTECTED, codes("Var.TableLevel5"))
-            Assert.Equal("7", DeviceValue(s, "Var.TableLevel1"))
-            Assert.Equal("0", DeviceValue(s, "Var.TableLevel5"))
+            Assert.Equal("7", s.DeviceValue("Var.TableLevel1"))
+            Assert.Equal("0", s.DeviceValue("Var.TableLevel5"))
 
             ' The write protection is asked for first; No refuses it.
             s.Answers.Enqueue(DialogResult.No)
             Assert.Equal(CTransmitter.RC_WRITE_PROTECTED, Write(s, {"Var.WriteProtection"}, {"1"})("Var.WriteProtection"))
-            Assert.Equal("0", DeviceValue(s, "Var.WriteProtection"))
+            Assert.Equal("0", s.DeviceValue("Var.WriteProtection"))
             Assert.Equal("0", s.Stored("Write protection set here"))
         End Using
     End Sub
@@ -144,9 +137,9 @@ Public Class DtmHookTests
         Using s As New DtmSession(False)
             s.Frame.Dtm.Store("Blocking distance").Value = "2"
             Dim opened As IExternGUIControl = s.Open("Installation setup")
-            Dim nextButton = DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next")
+            Dim nextButton = DtmSession.Button(opened, "Next")
             nextButton.PerformClick()
-            Dim height = Function() DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 1)
+            Dim height = Function() DtmSession.Row(opened, 1)
 
             height().TextBox1.Text = "1.5"
             Assert.Equal("2..30", s.Frame.Dtm.Store("Tank height").Range)
@@ -209,9 +202,9 @@ Public Class DtmHookTests
             ' A table of one point offers no conversion output functions.
             Assert.Equal("1,2,5", s.Frame.Dtm.Store("Output function").Range)
             opened = s.Open("Installation setup")
-            DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next").PerformClick()
-            DtmSession.Find(Of JALDETO.GUI.Controls.CJaldetoButton)(opened.ExternControl, Function(b) CStr(b.Tag) = "Next").PerformClick()
-            Assert.Equal(3, DtmSession.Find(Of CParameter)(opened.ExternControl, Function(p) p.ArgIndex = 3).ComboBox1.Items.Count)
+            DtmSession.Button(opened, "Next").PerformClick()
+            DtmSession.Button(opened, "Next").PerformClick()
+            Assert.Equal(3, DtmSession.Row(opened, 3).ComboBox1.Items.Count)
         End Using
     End Sub
 

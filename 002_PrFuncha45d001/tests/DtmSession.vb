@@ -30,10 +30,7 @@ Friend Class DtmSession
         m_Timer.Start()
         ' As a DTM that has read its device before: connecting asks no read-once question.
         Frame.Dtm.Store("Device data read").Value = "DATA_READ"
-        If a_Online Then
-            Frame.Connect()
-            WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
-        End If
+        If a_Online Then Connect()
     End Sub
 
     Public ReadOnly Property Device As CTransmitter
@@ -44,12 +41,21 @@ Friend Class DtmSession
 
     ''' <summary>Clicks the function's entry in the DTM's menu and gives the function that opened.</summary>
     Public Function Open(ByVal a_Name As String) As IExternGUIControl
-        For Each l_Item As ToolStripItem In Frame.GuiControl.FunctionMenu
-            If l_Item.Text = a_Name Then l_Item.PerformClick()
-        Next
+        ClickEntry(Frame.GuiControl.FunctionMenu, a_Name)
         Assert.NotNull(Frame.GuiControl.OpenedFunction)
         Return Frame.GuiControl.OpenedFunction
     End Function
+
+    ''' <summary>Clicks Connect in the frame's DTM menu and lets the connect run to its end.</summary>
+    Public Sub Connect()
+        ClickEntry(CType(Frame.MainMenuStrip.Items(0), ToolStripMenuItem).DropDownItems, "Connect")
+        WaitUntil(Function() Frame.Dtm.Environment.CurrentAction = TCurrentAction.ca_None)
+    End Sub
+
+    ''' <summary>Clicks the menu's entry of that text.</summary>
+    Private Shared Sub ClickEntry(ByVal a_Menu As ToolStripItemCollection, ByVal a_Text As String)
+        a_Menu.Cast(Of ToolStripItem)().First(Function(i) i.Text = a_Text).PerformClick()
+    End Sub
 
     ''' <summary>Lets the frame run until the condition holds; fails after the timeout.</summary>
     Public Sub WaitUntil(ByVal a_Condition As Func(Of Boolean), Optional ByVal a_TimeoutMs As Integer = 20000)
@@ -66,6 +72,13 @@ Friend Class DtmSession
         Return Frame.Dtm.Store(a_Parameter).Value
     End Function
 
+    ''' <summary>The transmitter's own value of an item, read now; the read must succeed.</summary>
+    Public Function DeviceValue(ByVal a_Item As String) As String
+        Dim l_Value As String = Nothing
+        Assert.Equal(CTransmitter.RC_SUCCESS, Device.Read(a_Item, l_Value))
+        Return l_Value
+    End Function
+
     ''' <summary>The first control of type T under a_Root (depth first) that the condition accepts.</summary>
     Public Shared Function Find(Of T As Control)(ByVal a_Root As Control, Optional ByVal a_Condition As Func(Of T, Boolean) = Nothing) As T
         For Each l_Child As Control In a_Root.Controls
@@ -76,6 +89,24 @@ Friend Class DtmSession
         Next
         Return Nothing
     End Function
+
+    ''' <summary>The function's navigation button tagged Back, Next or Cancel (a wizard's or the export and import's).</summary>
+    Public Shared Function Button(ByVal a_Function As IExternGUIControl, ByVal a_Tag As String) As JALDETO.GUI.Controls.CJaldetoButton
+        Return Find(Of JALDETO.GUI.Controls.CJaldetoButton)(a_Function.ExternControl, Function(b) CStr(b.Tag) = a_Tag)
+    End Function
+
+    ''' <summary>The function's parameter row of an argument; with a_Shown, only one that is shown now (a wizard's page).</summary>
+    Public Shared Function Row(ByVal a_Function As IExternGUIControl, ByVal a_ArgIndex As Integer, Optional ByVal a_Shown As Boolean = False) As CParameter
+        Return Find(Of CParameter)(a_Function.ExternControl, Function(p) p.ArgIndex = a_ArgIndex AndAlso (Not a_Shown OrElse p.Visible))
+    End Function
+
+    ''' <summary>Types a value into a grid cell as a user does: the cell becomes current, its editor opens, the text goes in and the edit is committed.</summary>
+    Public Shared Sub EditCell(ByVal a_Grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal a_Row As Integer, ByVal a_Col As Integer, ByVal a_Text As String)
+        a_Grid.Select(a_Row, a_Col)
+        Assert.True(a_Grid.BeginEdit(True))
+        a_Grid.Editor.Text = a_Text
+        a_Grid.EndEdit()
+    End Sub
 
     ''' <summary>Clicks a control as the mouse does, also one without PerformClick (a label).</summary>
     Public Shared Sub Click(ByVal a_Control As Control)
@@ -129,6 +160,27 @@ Friend Class DtmSession
         RemoveHandler Application.ThreadException, AddressOf RecordError
         Frame.GuiControl.CloseFunction()
         Frame.Dispose()
+    End Sub
+
+End Class
+
+''' <summary>A new folder under the temporary path for a test's files; Dispose deletes it with all it holds.</summary>
+Friend Class TempFolder
+    Implements IDisposable
+
+    Private ReadOnly m_Path As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(m_Path)
+    End Sub
+
+    ''' <summary>The full path of a file in the folder.</summary>
+    Public Function File(ByVal a_Name As String) As String
+        Return IO.Path.Combine(m_Path, a_Name)
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(m_Path, True)
     End Sub
 
 End Class

@@ -1,25 +1,18 @@
-Imports JALDETO.GUI.Controls
-
 ''' <summary>
 ''' The setup wizards as the DTM opens them from its menu, online with the simulated transmitter:
 ''' each from its first page to its result, then the rules they rest on.
 ''' </summary>
 Public Class SetupWizardTests
 
-    ''' <summary>The wizard's navigation button tagged Back, Next or Cancel.</summary>
-    Private Shared Function Button(ByVal a_Wizard As IExternGUIControl, ByVal a_Tag As String) As CJaldetoButton
-        Return DtmSession.Find(Of CJaldetoButton)(a_Wizard.ExternControl, Function(b) CStr(b.Tag) = a_Tag)
-    End Function
-
     ''' <summary>Clicks the wizard's navigation button tagged Back, Next or Cancel.</summary>
     Private Shared Sub Press(ByVal a_Wizard As IExternGUIControl, ByVal a_Tag As String)
-        Assert.True(Button(a_Wizard, a_Tag).Enabled, a_Tag & " is disabled")
-        Button(a_Wizard, a_Tag).PerformClick()
+        Assert.True(DtmSession.Button(a_Wizard, a_Tag).Enabled, a_Tag & " is disabled")
+        DtmSession.Button(a_Wizard, a_Tag).PerformClick()
     End Sub
 
     ''' <summary>The wizard's parameter row of an argument that is shown now.</summary>
     Private Shared Function Row(ByVal a_Wizard As IExternGUIControl, ByVal a_Arg As Integer) As CParameter
-        Return DtmSession.Find(Of CParameter)(a_Wizard.ExternControl, Function(p) p.ArgIndex = a_Arg AndAlso p.Visible)
+        Return DtmSession.Row(a_Wizard, a_Arg, True)
     End Function
 
     ''' <summary>Selects the entry of a value in a combo row.</summary>
@@ -41,12 +34,16 @@ Public Class SetupWizardTests
         Return l_Results.ToArray()
     End Function
 
-    ''' <summary>The transmitter's value of an item.</summary>
-    Private Shared Function DeviceValue(ByVal s As DtmSession, ByVal a_Item As String) As String
-        Dim l_Value As String = Nothing
-        Assert.Equal(CByte(0), s.Device.Read(a_Item, l_Value))
-        Return l_Value
-    End Function
+    ''' <summary>Through the installation setup with the tank height 12 and its other values as they are, answering its last step's question with a_Answer.</summary>
+    Private Shared Sub InstallTankHeight12(ByVal s As DtmSession, ByVal w As IExternGUIControl, ByVal a_Answer As DialogResult)
+        Press(w, "Next")
+        Row(w, 1).TextBox1.Text = "12"
+        For i As Integer = 1 To 6
+            Press(w, "Next")
+        Next
+        s.Answers.Enqueue(a_Answer)
+        Press(w, "Next")
+    End Sub
 
     <Fact>
     Public Sub InstallationSetupWritesItsSevenValuesToTheDevice()
@@ -73,9 +70,9 @@ Public Class SetupWizardTests
             Assert.Equal("TANK7", s.Stored("Tag"))
             Assert.Contains("TANK7", s.Stored("InstallationSetupSummary"))
             Assert.Equal({"12", "2", "1", "1", "11", "1", "TANK7"},
-                         {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.OutputRange"),
-                          DeviceValue(s, "Var.Distance4mA"), DeviceValue(s, "Var.Distance20mA"), DeviceValue(s, "Var.ErrorMode"),
-                          DeviceValue(s, "Var.Tag")})
+                         {s.DeviceValue("Var.TankHeight"), s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.OutputRange"),
+                          s.DeviceValue("Var.Distance4mA"), s.DeviceValue("Var.Distance20mA"), s.DeviceValue("Var.ErrorMode"),
+                          s.DeviceValue("Var.Tag")})
         End Using
     End Sub
 
@@ -100,8 +97,8 @@ Public Class SetupWizardTests
             s.WaitUntil(Function() w.ExternControl.Enabled)
             Assert.StartsWith("Output function:", s.Stored("OutputSetupSummary"))
             Assert.Equal({"2", "2", "9", "1", "1"},
-                         {DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA"), DeviceValue(s, "Var.Distance20mA"),
-                          DeviceValue(s, "Var.OutputRange"), DeviceValue(s, "Var.ErrorMode")})
+                         {s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.Distance4mA"), s.DeviceValue("Var.Distance20mA"),
+                          s.DeviceValue("Var.OutputRange"), s.DeviceValue("Var.ErrorMode")})
         End Using
     End Sub
 
@@ -126,42 +123,36 @@ Public Class SetupWizardTests
             s.WaitUntil(Function() w.ctlSpectrumDisplay.Visible)
             Press(w, "Next")
 
-            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not Button(w, "Next").Enabled)
+            s.WaitUntil(Function() s.Stored("Empty spectrum data") <> "" AndAlso Not DtmSession.Button(w, "Next").Enabled)
             Assert.Equal("1", s.Stored("Empty spectrum"))
             Assert.NotEqual("", s.Stored("Last upload time"))
-            Assert.Equal("3", DeviceValue(s, "Var.SpectrumType"))
+            Assert.Equal("3", s.DeviceValue("Var.SpectrumType"))
             Assert.Empty(s.Messages)
         End Using
     End Sub
 
     <Fact>
     Public Sub ConversionSetupComputesATanksTableExportsItAndStoresItOnFinish()
-        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString())
-        IO.Directory.CreateDirectory(folder)
-        Try
-            Using s As New DtmSession()
-                Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
-                Press(w, "Next")
-                Choose(Row(w, 4), "41")
-                Press(w, "Next")
-                w.TankShape.SelectedIndex = 7
-                Press(w, "Next")
-                Assert.True(w.fgTable.Visible AndAlso w.C1Chart1.Visible)
-                Assert.Equal({5.0, 30000.0}, {CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
+            Press(w, "Next")
+            Choose(Row(w, 4), "41")
+            Press(w, "Next")
+            w.TankShape.SelectedIndex = 7
+            Press(w, "Next")
+            Assert.True(w.fgTable.Visible AndAlso w.C1Chart1.Visible)
+            Assert.Equal({5.0, 30000.0}, {CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
 
-                s.FileNames.Enqueue(IO.Path.Combine(folder, "table.csv"))
-                w.Export.PerformClick()
-                Dim lines() As String = IO.File.ReadAllLines(IO.Path.Combine(folder, "table.csv"))
-                Assert.Equal(31, lines.Length)
-                Assert.Equal("Level;Conversion", lines(0))
-                Assert.Equal(CStr(5.0) & ";" & CStr(30000.0), lines(30))
+            s.FileNames.Enqueue(folder.File("table.csv"))
+            w.Export.PerformClick()
+            Dim lines() As String = IO.File.ReadAllLines(folder.File("table.csv"))
+            Assert.Equal(31, lines.Length)
+            Assert.Equal("Level;Conversion", lines(0))
+            Assert.Equal(CStr(5.0) & ";" & CStr(30000.0), lines(30))
 
-                Press(w, "Next")
-                Assert.Equal({"30", "41", "5", "30000"}, {s.Stored("Table size"), s.Stored("Conversion unit"), s.Stored("L_29"), s.Stored("V_29")})
-            End Using
-        Finally
-            IO.Directory.Delete(folder, True)
-        End Try
+            Press(w, "Next")
+            Assert.Equal({"30", "41", "5", "30000"}, {s.Stored("Table size"), s.Stored("Conversion unit"), s.Stored("L_29"), s.Stored("V_29")})
+        End Using
     End Sub
 
     <Fact>
@@ -170,18 +161,18 @@ Public Class SetupWizardTests
             Dim w As CMethodCurrentCalibration = CType(s.Open("Current output calibration"), CMethodCurrentCalibration)
             Press(w, "Next")
             s.WaitUntil(Function() w.Enabled AndAlso w.TextBox1.Visible)
-            Assert.Equal("4", DeviceValue(s, "Cmd2.LoopCurrent"))
+            Assert.Equal("4", s.DeviceValue("Cmd2.LoopCurrent"))
             w.TextBox1.Text = "4.02"
             Press(w, "Next")
             s.WaitUntil(Function() w.Enabled AndAlso w.TextBox1.Text = "20")
-            Assert.Equal("20", DeviceValue(s, "Cmd2.LoopCurrent"))
+            Assert.Equal("20", s.DeviceValue("Cmd2.LoopCurrent"))
             w.TextBox1.Text = "19.97"
             Press(w, "Next")
 
             s.WaitUntil(Function() w.Enabled AndAlso Not w.TextBox1.Visible)
-            Assert.Equal(4.02, Val(DeviceValue(s, "Cmd45.MeasuredCurrent")), 5)
-            Assert.Equal(19.97, Val(DeviceValue(s, "Cmd46.MeasuredCurrent")), 5)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal(4.02, Val(s.DeviceValue("Cmd45.MeasuredCurrent")), 5)
+            Assert.Equal(19.97, Val(s.DeviceValue("Cmd46.MeasuredCurrent")), 5)
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
             Assert.Empty(s.Messages)
         End Using
     End Sub
@@ -192,15 +183,9 @@ Public Class SetupWizardTests
             Dim w As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
             Press(w, "Next")
             Dim installation As CMethodInstallationSetup = DtmSession.Find(Of CMethodInstallationSetup)(w)
-            Press(installation, "Next")
-            Row(installation, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(installation, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.Yes)
-            Press(installation, "Next")
+            InstallTankHeight12(s, installation, DialogResult.Yes)
             s.WaitUntil(Function() installation.IsDisposed)
-            Assert.Equal("12", DeviceValue(s, "Var.TankHeight"))
+            Assert.Equal("12", s.DeviceValue("Var.TankHeight"))
 
             Press(w, "Next")
             Dim spectrum As CMethodEmptySpectrumSetup_2 = DtmSession.Find(Of CMethodEmptySpectrumSetup_2)(w)
@@ -229,12 +214,12 @@ Public Class SetupWizardTests
             s.Answers.Enqueue(DialogResult.Yes)
             Press(output, "Next")
             s.WaitUntil(Function() output.IsDisposed)
-            Assert.Equal("2", DeviceValue(s, "Var.OutputFunction"))
+            Assert.Equal("2", s.DeviceValue("Var.OutputFunction"))
 
             Assert.Equal({"12", "2"}, {s.Stored("Tank height"), s.Stored("Output function")})
             Assert.Equal({"Success", "Success", "NotImplemented", "Success"}, Results(w))
             Press(w, "Next")
-            Assert.False(Button(w, "Next").Enabled)
+            Assert.False(DtmSession.Button(w, "Next").Enabled)
         End Using
     End Sub
 
@@ -258,10 +243,10 @@ Public Class SetupWizardTests
             Press(c, "Next")
             Assert.Equal({c.Translator.GetEntry("msg_IncorrectInput"), c.Translator.GetEntry("MethodCurrentCalibration_ValueOutOfRange") & "4..8"},
                          s.Messages.GetRange(1, 2))
-            Assert.Equal("4", DeviceValue(s, "Cmd45.MeasuredCurrent"))
+            Assert.Equal("4", s.DeviceValue("Cmd45.MeasuredCurrent"))
             Press(c, "Cancel")
             s.WaitUntil(Function() c.Enabled)
-            Assert.Equal("0", DeviceValue(s, "Cmd40.FixedCurrent"))
+            Assert.Equal("0", s.DeviceValue("Cmd40.FixedCurrent"))
         End Using
     End Sub
 
@@ -275,7 +260,7 @@ Public Class SetupWizardTests
             Choose(Row(w, 3), "2")
             Press(w, "Cancel")
             Assert.Equal({"10", "1"}, {s.Stored("Tank height"), s.Stored("Output function")})
-            Assert.True(Button(w, "Next").Enabled AndAlso Row(w, 3) Is Nothing)
+            Assert.True(DtmSession.Button(w, "Next").Enabled AndAlso Row(w, 3) Is Nothing)
 
             w = s.Open("Current output setup")
             Press(w, "Next")
@@ -284,18 +269,12 @@ Public Class SetupWizardTests
             Row(w, 13).TextBox1.Text = "3"
             Press(w, "Cancel")
             Assert.Equal({"1", "0"}, {s.Stored("Output function"), s.Stored("Distance at 4 mA")})
-            Assert.Equal({"10", "1", "0"}, {DeviceValue(s, "Var.TankHeight"), DeviceValue(s, "Var.OutputFunction"), DeviceValue(s, "Var.Distance4mA")})
+            Assert.Equal({"10", "1", "0"}, {s.DeviceValue("Var.TankHeight"), s.DeviceValue("Var.OutputFunction"), s.DeviceValue("Var.Distance4mA")})
 
             Dim complete As CCompleteSetup = CType(s.Open("Complete setup"), CCompleteSetup)
             Press(complete, "Next")
             Dim installation As CMethodInstallationSetup = DtmSession.Find(Of CMethodInstallationSetup)(complete)
-            Press(installation, "Next")
-            Row(installation, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(installation, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.No)
-            Press(installation, "Next")
+            InstallTankHeight12(s, installation, DialogResult.No)
             Assert.Equal("12", s.Stored("Tank height"))
             Press(complete, "Cancel")
             Assert.Equal("10", s.Stored("Tank height"))
@@ -362,14 +341,8 @@ Public Class SetupWizardTests
             Press(w, "Next")
             Assert.Equal({0.0, 0.0, 2.0, 15.708}, {CDbl(w.fgTable(1, 1)), CDbl(w.fgTable(1, 2)), CDbl(w.fgTable(30, 1)), CDbl(w.fgTable(30, 2))})
 
-            w.fgTable.Select(5, 2)
-            w.fgTable.BeginEdit(True)
-            w.fgTable.Editor.Text = "-1"
-            w.fgTable.EndEdit()
-            w.fgTable.Select(5, 1)
-            w.fgTable.BeginEdit(True)
-            w.fgTable.Editor.Text = "0.1"
-            w.fgTable.EndEdit()
+            DtmSession.EditCell(w.fgTable, 5, 2, "-1")
+            DtmSession.EditCell(w.fgTable, 5, 1, "0.1")
             Assert.Equal({w.Translator.GetEntry("ConversionTable_ValueLessZero"), w.Translator.GetEntry("ConversionTable_ValueIsSmall") & CStr(CSng(0.207))},
                          s.Messages)
             Assert.Equal(0.276, CDbl(w.fgTable(5, 1)))
@@ -395,16 +368,10 @@ Public Class SetupWizardTests
             Assert.Equal({notConnected, notConnected}, s.Messages)
 
             Dim w As IExternGUIControl = s.Open("Installation setup")
-            Press(w, "Next")
-            Row(w, 1).TextBox1.Text = "12"
-            For i As Integer = 1 To 6
-                Press(w, "Next")
-            Next
-            s.Answers.Enqueue(DialogResult.No)
-            Press(w, "Next")
+            InstallTankHeight12(s, w, DialogResult.No)
             Assert.Equal(CType(w, CMethodInstallationSetup).Translator.GetEntry("msg_DataStoredInDBOnly"), s.Messages(2))
             Assert.Equal("12", s.Stored("Tank height"))
-            Assert.False(Button(w, "Next").Enabled)
+            Assert.False(DtmSession.Button(w, "Next").Enabled)
         End Using
     End Sub
 
