@@ -251,6 +251,37 @@ Public Class SetupWizardTests
     End Sub
 
     <Fact>
+    Public Sub AnEmptyValueIsRefusedAndNotWritten()
+        Using s As New DtmSession()
+            Dim w As IExternGUIControl = s.Open("Current output setup")
+            Press(w, "Next")
+            Press(w, "Next")
+            Row(w, 11).TextBox1.Text = ""
+            Press(w, "Next")
+            Assert.Equal({CType(w, CMethodCurrentOutputSetup).Translator.GetEntry("msg_InvalidParameter")}, s.Messages)
+            Assert.NotNull(Row(w, 11))
+            Assert.Equal("10", s.DeviceValue("Var.Level20mA"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ALengthUnitChangedInAFunctionIsTheUnitOfTheConvertedLengths()
+        Using s As New DtmSession(False)
+            Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
+            Press(w, "Next")
+            Choose(Row(w, 0), "48")
+            Press(w, "Next")
+            Assert.Equal({"500", "cm"}, {DtmSession.Row(w, 88).Value, DtmSession.Row(w, 88).UnitName})
+            Press(w, "Next")
+            Press(w, "Next")
+
+            Dim installation As IExternGUIControl = s.Open("Installation setup")
+            Press(installation, "Next")
+            Assert.Equal({"1000", "cm"}, {Row(installation, 1).Value, Row(installation, 1).UnitName})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CancelRestoresTheValuesTheWizardChanged()
         Using s As New DtmSession()
             Dim w As IExternGUIControl = s.Open("Installation setup")

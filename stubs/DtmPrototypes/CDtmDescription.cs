@@ -3,6 +3,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.IO;
 
 namespace JALDETO.DtmMainPrototypes
 {
@@ -36,11 +37,34 @@ namespace JALDETO.DtmMainPrototypes
         public List<CDtmFunction> Functions = new List<CDtmFunction>();
         public List<CDtmHook> Hooks = new List<CDtmHook>();
 
-        public static CDtmDescription Load(string file)
+        /// <summary>The value lists (tables named ...Table) by name: each Value's Name, "$" names translated.</summary>
+        public Dictionary<string, Dictionary<string, string>> ValueLists = new Dictionary<string, Dictionary<string, string>>();
+
+        /// <summary>Reads the description; "$" names of the value lists are translated from its file of texts in that language (fallback eng).</summary>
+        public static CDtmDescription Load(string file, string language)
         {
             var data = new DataSet();
             data.ReadXml(file);
+            string texts = Path.ChangeExtension(file, null) + "_" + language + ".xml";
+            var translations = new DataSet();
+            translations.ReadXml(File.Exists(texts) ? texts : Path.ChangeExtension(file, null) + "_eng.xml");
             var description = new CDtmDescription();
+            foreach (DataTable table in data.Tables)
+                if (table.TableName.EndsWith("Table"))
+                {
+                    var list = new Dictionary<string, string>();
+                    foreach (DataRow row in table.Rows)
+                    {
+                        string name = Text(row, "Name");
+                        if (name.StartsWith("$"))
+                            foreach (DataRow text in translations.Tables[0].Rows)
+                                if (Text(text, "Id") == name.Substring(1))
+                                    name = Text(text, "Name");
+                        if (!list.ContainsKey(Text(row, "Value")))
+                            list.Add(Text(row, "Value"), name);
+                    }
+                    description.ValueLists.Add(table.TableName, list);
+                }
             foreach (DataRow row in data.Tables["Parameter"].Rows)
             {
                 var parameter = new CDtmParameter

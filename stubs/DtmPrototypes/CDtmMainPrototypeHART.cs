@@ -8,6 +8,7 @@ using System.Globalization;
 using System.IO;
 using System.Reflection;
 using System.Runtime.InteropServices;
+using System.Text.RegularExpressions;
 using IKS.DTM.FDT.Runtime;
 using IKS.DTM.PrivateFunctions;
 
@@ -34,14 +35,14 @@ namespace JALDETO.DtmMainPrototypes
         public CDtmMainPrototypeHART(string installationPath)
         {
             InstallationPath = installationPath;
-            Description = CDtmDescription.Load(Path.Combine(Path.Combine(installationPath, "XMLData"), "DTMDataModel.xml"));
+            Environment = new CAppEnvironment { AppPath = installationPath, Language = "eng", PrivateDialogEnabled = true };
+            Description = CDtmDescription.Load(Path.Combine(Path.Combine(installationPath, "XMLData"), "DTMDataModel.xml"), Environment.Language);
             foreach (CDtmParameter p in Description.Parameters.Values)
                 Store.Add(p.Name, new CFunctionArgument
                 {
                     Name = p.Name, CommunicationItem = p.Item, DefaultValue = p.Default, Value = p.Default,
                     Unit = p.Unit, Range = p.Range, Comment = p.Comment, TreeItemFlags = (TTreeItemFlags)p.Flags
                 });
-            Environment = new CAppEnvironment { AppPath = installationPath, Language = "eng", PrivateDialogEnabled = true };
             Settle();
         }
 
@@ -404,8 +405,8 @@ namespace JALDETO.DtmMainPrototypes
         }
 
         /// <summary>
-        /// Calls the Change hooks of each changed parameter once, computes the ranges, defaults and values of the description, and hands what
-        /// changed to the open functions.
+        /// Calls the Change hooks of each changed parameter once, computes the ranges, defaults, values and units of the description, and hands
+        /// what changed to the open functions.
         /// </summary>
         private void Settle()
         {
@@ -433,6 +434,15 @@ namespace JALDETO.DtmMainPrototypes
                     p.Value = text;
                 m_touched.Add(p.Name);
             }
+            foreach (CDtmParameter d in Description.Parameters.Values)
+            {
+                string unit = UnitText(d.Unit);
+                if (unit != Store[d.Name].Unit)
+                {
+                    Store[d.Name].Unit = unit;
+                    m_touched.Add(d.Name);
+                }
+            }
             foreach (string name in m_touched)
             {
                 CFunctionArgument p = Store[name];
@@ -445,12 +455,28 @@ namespace JALDETO.DtmMainPrototypes
                             continue;
                         open.Value = p.Value;
                         open.Range = p.Range;
+                        open.Unit = p.Unit;
                         open.DefaultValue = p.DefaultValue;
                         open.TreeItemFlags = p.TreeItemFlags;
                         open.ParameterFlags = WithHostFlags(open.ParameterFlags, p);
                     }
             }
             m_touched.Clear();
+        }
+
+        /// <summary>
+        /// A unit of the description as the functions see it: "{Table:Parameter}" and what follows is the name that the value
+        /// list Table gives Parameter's value, then the rest ("{LengthUnitTable:Length unit}/min" reads "cm/min" with Length
+        /// unit 48); any other unit stands as it is.
+        /// </summary>
+        private string UnitText(string unit)
+        {
+            Match governed = Regex.Match(unit, @"^\{(\w+):([^}]+)\}");
+            if (!governed.Success)
+                return unit;
+            string name;
+            Description.ValueLists[governed.Groups[1].Value].TryGetValue(Store[governed.Groups[2].Value].Value, out name);
+            return name + unit.Substring(governed.Length);
         }
 
         /// <summary>The store's value of the device item, or null when no parameter has it.</summary>
@@ -469,9 +495,10 @@ namespace JALDETO.DtmMainPrototypes
             return (own & ~hostFlags) | (p.ParameterFlags & hostFlags);
         }
 
-        private static void CheckRange(CFunctionArgument p)
+        /// <summary>A value is invalid out of its range, and where the parameter's Format is numeric (a C format of a number), when it is no number.</summary>
+        private void CheckRange(CFunctionArgument p)
         {
-            if (InRange(p.Value, p.Range))
+            if (InRange(p.Value, p.Range) && (!Regex.IsMatch(Description.Parameters[p.Name].Format, "%[-+ #0-9.]*l?[diufeEgGxX]") || IsNumber(p.Value, out _)))
                 p.ParameterFlags &= ~TParameterFlags.invalid;
             else
                 p.ParameterFlags |= TParameterFlags.invalid;
@@ -483,7 +510,7 @@ namespace JALDETO.DtmMainPrototypes
             if (string.IsNullOrEmpty(range))
                 return true;
             double v;
-            if (!double.TryParse(value.Replace(',', '.'), NumberStyles.Float, CultureInfo.InvariantCulture, out v))
+            if (!IsNumber(value, out v))
                 return false;
             foreach (string part in range.Split(','))
             {
@@ -494,6 +521,11 @@ namespace JALDETO.DtmMainPrototypes
                     return true;
             }
             return false;
+        }
+
+        private static bool IsNumber(string value, out double number)
+        {
+            return double.TryParse(value.Replace(',', '.'), NumberStyles.Float, CultureInfo.InvariantCulture, out number);
         }
     }
 }
