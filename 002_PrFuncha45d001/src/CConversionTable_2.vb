@@ -351,7 +351,7 @@ Partial Friend Class CConversionTable_2
       If m_ActualTable.TableSize = 0 And FunctionArguments(eConversionTableHeader.TableSize).IntValue = 0 Then
         Return False
       Else
-        For idx = 0 To m_InitialTable.TableSize - 1
+        For idx = 0 To m_ActualTable.TableSize - 1
           If FunctionArguments(idx + TABLE_HEADER_SIZE).DoubleValue <> m_ActualTable.X(idx) Then
             Return True
           End If
@@ -777,7 +777,7 @@ Partial Friend Class CConversionTable_2
     Dim lineText As String
     Dim ordinaryNumber As Integer
     Dim fleLength As Integer
-    Dim fs As System.IO.FileStream
+    Dim fs As System.IO.FileStream = Nothing
     Dim idx As Integer = 0
 
     If AppEnvironment.PrivateDialogEnabled = True Then
@@ -792,7 +792,7 @@ Partial Friend Class CConversionTable_2
             fs = System.IO.File.OpenRead(path)
             fleLength = CInt(fs.Length)
             If fleLength > 0 Then
-              Dim fileStreamReader As System.IO.StreamReader = New System.IO.StreamReader(path)
+              Dim fileStreamReader As System.IO.StreamReader = New System.IO.StreamReader(fs)
               ' The first line is read and discarded as a header. After it come at most 30 data
               ' lines, each of the form level;volume as shown in the tooltip.
               lineText = fileStreamReader.ReadLine()
@@ -811,6 +811,8 @@ Partial Friend Class CConversionTable_2
                 data(1) = data(1).Replace(",", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)
                 ' Line n overwrites point n-1 whatever the current table holds.
                 ordinaryNumber = idx
+                Dim oldX As Double = m_ActualTable.X(ordinaryNumber - 1)
+                Dim oldY As Double = m_ActualTable.Y(ordinaryNumber - 1)
                 If Not IsNothing(data(0)) Then
                   m_ActualTable.X(ordinaryNumber - 1) = CDbl(data(0))
                   Dim sValue As String = CUtils.GetFormattedValue(CStr(m_ActualTable.X(ordinaryNumber - 1)), m_DisplayLevelFormat)
@@ -824,17 +826,23 @@ Partial Friend Class CConversionTable_2
                   fgTable.Item(ordinaryNumber, 2) = CDbl(sValue)
                 End If
                 ' Imported points must be non-negative and non-decreasing in both columns. The
-                ' first line that breaks this is blanked and the import stops, keeping the earlier
+                ' first line that breaks this is discarded and the import stops, keeping the earlier
                 ' lines.
                 If idx > 1 Then
                   If m_ActualTable.Y(ordinaryNumber - 1) < m_ActualTable.Y(ordinaryNumber - 2) Or m_ActualTable.Y(ordinaryNumber - 1) < 0 Then
                     fgTable.Item(idx, 2) = Nothing
                     fgTable.Item(idx, 1) = Nothing
+                    m_ActualTable.X(ordinaryNumber - 1) = oldX
+                    m_ActualTable.Y(ordinaryNumber - 1) = oldY
+                    Me.UpdateGUI()
                     Exit Sub
                   End If
                   If m_ActualTable.X(ordinaryNumber - 1) < m_ActualTable.X(ordinaryNumber - 2) Or m_ActualTable.X(ordinaryNumber - 1) < 0 Then
                     fgTable.Item(idx, 1) = Nothing
                     fgTable.Item(idx, 2) = Nothing
+                    m_ActualTable.X(ordinaryNumber - 1) = oldX
+                    m_ActualTable.Y(ordinaryNumber - 1) = oldY
+                    Me.UpdateGUI()
                     Exit Sub
                   End If
                 End If
@@ -869,6 +877,9 @@ Partial Friend Class CConversionTable_2
           fs.Close()
         End If
       Catch ex As Exception
+        AppEnvironment.ShowMessage(ex.Message, Translator.GetEntry("Ctrl_ExportImport"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+      Finally
+        If Not fs Is Nothing Then fs.Close()
       End Try
     Else
       AppEnvironment.ShowMessage(Translator.GetEntry("msg_PrivateDialogDisabled"), Translator.GetEntry("Ctrl_ExportImport"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
