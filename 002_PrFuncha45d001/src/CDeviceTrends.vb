@@ -176,7 +176,7 @@ Public Class CConversionTrend
       Case 4
         GetNewUnitValue = a_Value / 28.3168466
       Case 5
-        GetNewUnitValue = a_Value / 158.9284
+        GetNewUnitValue = a_Value / 158.98284
       Case 6
         GetNewUnitValue = a_Value
       Case 7
