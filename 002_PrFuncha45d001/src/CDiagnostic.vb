@@ -165,6 +165,7 @@ Partial Public Class CDiagnostic
 
     Public Overrides Sub UpdateDataFromExternalControl(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
         MyBase.UpdateDataFromExternalControl(a_args, a_env)
+        m_DataFromExternalControlUpdated = True
     End Sub
 
     Public Overrides Sub UpdateDataToExternalControl(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
@@ -202,30 +203,30 @@ Partial Public Class CDiagnostic
         A = a_args(2).DoubleValue
         ' Three decimals are kept, for example 0.12345 gives 123.45, then 123, then 0.123.
         A = A * 1000
-        B = A
-        A = B
+        B = Math.Abs(A)
+        A = Math.Sign(A) * B
         A = A / 1000
         a_args(2).DoubleValue = A
 
         A = a_args(4).DoubleValue
         A = A * 1000
-        B = A
-        A = B
+        B = Math.Abs(A)
+        A = Math.Sign(A) * B
         A = A / 1000
         a_args(4).DoubleValue = A
 
         A = a_args(5).DoubleValue
         A = A * 1000
-        B = A
-        A = B
+        B = Math.Abs(A)
+        A = Math.Sign(A) * B
         A = A / 1000
         a_args(5).DoubleValue = A
 
         A = a_args(8).DoubleValue
         ' Two decimals are kept, for example 4.567 gives 456.7, then 457, then 4.57.
         A = A * 100
-        B = A
-        A = B
+        B = Math.Abs(A)
+        A = Math.Sign(A) * B
         A = A / 100
         a_args(8).DoubleValue = A
 
