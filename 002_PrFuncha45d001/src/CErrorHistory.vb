@@ -159,7 +159,7 @@ Public Class CErrorHistory
         m_Prms(27).Visible = False
         m_Prms(29).Visible = False
         m_Prms(30).Visible = False
-        m_Prms(10).Visible = False
+        m_Prms(10).Visible = True
 
     End Sub
 
@@ -340,6 +340,7 @@ Public Class CErrorHistory
                  ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, _
                  ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
         MyBase.UpdateDataFromExternalControl(a_args, a_env)
+        m_DataFromExternalControlUpdated = True
 
     End Sub
 
@@ -555,6 +556,10 @@ Public Class CErrorHistory
                 FunctionArguments(25).Value = a_args.Value
             ElseIf s = FunctionArguments(27).CommunicationItem Then
                 FunctionArguments(27).Value = a_args.Value
+            ElseIf s = FunctionArguments(29).CommunicationItem Then
+                FunctionArguments(29).Value = a_args.Value
+            ElseIf s = FunctionArguments(30).CommunicationItem Then
+                FunctionArguments(30).Value = a_args.Value
             End If
 
         Catch ex As Exception
