@@ -392,10 +392,10 @@ Friend Class CErrorRecords
             ep.Entries(idx).Temperature = m_RC.GetIntegerFromInt16(a_str, idx * 16 + 12)
         Next idx
 
-        ' In a custom format, "/" and ":" become the current culture's separators. The stored
-        ' timestamp parses only if it was written under the same culture, otherwise ParseExact
-        ' throws FormatException.
-        Dim t_time As DateTime = DateTime.ParseExact(a_time, C_DEFAULT_DATE_FORMAT, System.Globalization.CultureInfo.CurrentCulture)
+        ' In a custom format, "/" and ":" become the current culture's separators, which may
+        ' differ between sessions, so only the digits of the stored timestamp are parsed.
+        Dim t_digits As String = System.Text.RegularExpressions.Regex.Replace(a_time, "[^0-9]", "")
+        Dim t_time As DateTime = DateTime.ParseExact(t_digits, "MMddyyyyHHmmss", System.Globalization.CultureInfo.InvariantCulture)
         m_EventsInfo.Init(ep, t_time)
         Me.UpdateTable(1, m_EventsInfo.EventData)
         FG.Visible = True
@@ -448,6 +448,8 @@ Friend Class CErrorRecords
             HBT_1.Visible = True
             btnCancel.Visible = True
             SetButtonsState(False)
+        Else
+            FG.Visible = True
         End If
     End Sub 'btnUpdate_Click
 
@@ -491,10 +493,12 @@ Friend Class CErrorRecords
             CreateProtocolData(str_time, HBT_1.ExtractedData, False)
         ElseIf a_Reason = CHartBlockTransfer.eJobFinishedReason.UserRequest Then
             ' A user cancel returns here with no message.
+            FG.Visible = True
             Exit Sub
         Else
             caption = Translator.GetEntry("ErrRec_Header")
             msg = Translator.GetEntry("msg_ER_UploadFailed")
+            FG.Visible = True
             AppEnvironment.ShowMessage(msg, caption, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error, 0)
             ' Any other failure also aborts all pending asynchronous communication.
             AppEnvironment.Communication.abortAllAsync()
@@ -513,6 +517,7 @@ Friend Class CErrorRecords
                                        Chr(13) & Chr(10) & "Response code - " & a_args.ResponseCode(0).ToString(), _
                                          lblHeader.Text, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, 0)
         Else
+            FG.Visible = True
             AppEnvironment.ShowMessage(Translator.GetEntry("msg_ReadErrRecordsFailed"), _
                                        lblHeader.Text, Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Warning, 0)
         End If
