@@ -628,8 +628,8 @@ Public Class CErrorTrend
         CErrorTrendArea1.SetLanguage(m_Translator)
 
         ' Flag names are translated only once the structure exists, that is after
-        ' SetTrendContainer. Called earlier, only caption, menu entry and the area change, and the
-        ' flag names keep their English defaults.
+        ' SetTrendContainer. Called earlier, only caption, menu entry and the area change, and
+        ' SetTrendContainer applies the stored translator to the flag names afterwards.
         If m_ErrorTrends.ErrorTrends IsNot Nothing Then
             m_ErrorTrends.ErrorTrends(IErrorTrend.eErrorTrend.HWERROR).Name = m_Translator.GetEntry("flg_HWError")
             m_ErrorTrends.ErrorTrends(IErrorTrend.eErrorTrend.LEVELLOSTIN_TANKBOTTOMINFO).Name = m_Translator.GetEntry("flg_PeakLostInTankBottomInfo")
@@ -677,6 +677,7 @@ Public Class CErrorTrend
         m_TrendContainer = a_Container
         CreateErrorTrendStructure()
         UpdateControl()
+        If m_Translator IsNot Nothing Then SetLanguage(m_Translator)
     End Sub
 
     ''' <summary>
