@@ -39,6 +39,7 @@ Partial Public Class CErrorTrendArea
             BlockAlign = m_Blockalign
         End Get
         Set(ByVal Value As MConst.eBlockAlign)
+            m_Blockalign = Value
             For Each item As CErrorTrendItem In m_ErrorTrendItems
                 item.setBlockAlign(Value)
             Next item
@@ -50,6 +51,7 @@ Partial Public Class CErrorTrendArea
                     C1Chart1.ChartArea.AxisY.ScrollBar.Value = 0
                     C1Chart1.ChartArea.AxisY.Origin = 0
                     C1Chart1.ChartArea.AxisY.ScrollBar.Min = 0
+                    C1Chart1.ChartArea.AxisY.Min = 0
                 Case MConst.eBlockAlign.eba_AlignNumbersMiddle
                     ' The axis starts half a unit before 0, so block 0 sits half a unit in from
                     ' the edge.
@@ -141,6 +143,7 @@ Partial Public Class CErrorTrendArea
         If (m_Blocknumber > 5) Then
             C1Chart1.ChartArea.AxisY.ScrollBar.Max = m_Blocknumber
         End If
+        RedrawValueLabels()
     End Sub
     Public Sub clear() Implements IErrorTrend.clear
         Dim l_ChartSeries As C1.Win.C1Chart.ChartDataSeriesCollection = C1Chart1.ChartGroups.Group0.ChartData.SeriesList
@@ -383,6 +386,7 @@ Partial Public Class CErrorTrendArea
     Private Sub C1Chart1_ChartChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         Static l_Scale As Double = 1
         Static l_Value As Double = 0
+        Dim l_ScaleChanged As Boolean = l_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale
         ' A zoom change recomputes the labels for the new visible range and refits the trend axis.
         If l_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale Then
             l_Scale = C1Chart1.ChartArea.AxisY.ScrollBar.Scale
@@ -391,9 +395,9 @@ Partial Public Class CErrorTrendArea
             C1Chart1.ChartArea.AxisX.ScrollBar.Scale = m_LeftScale
         End If
 
-        ' After the block above, the scales are equal, so the event fires when the scroll position
+        ' The event fires when the zoom scale changed or the scroll position
         ' differs from the last one reported.
-        If l_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale _
+        If l_ScaleChanged _
         Or l_Value <> C1Chart1.ChartArea.AxisY.ScrollBar.Value Then
             l_Value = C1Chart1.ChartArea.AxisY.ScrollBar.Value
             RaiseEvent ScaleChanged(C1Chart1.ChartArea.AxisY.ScrollBar.Scale, C1Chart1.ChartArea.AxisY.ScrollBar.Value)
