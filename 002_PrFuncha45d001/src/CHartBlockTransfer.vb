@@ -713,7 +713,7 @@ Friend Class CHartBlockTransfer
             ' 0, response code at byte 1, and at byte 2 the count of valid data bytes.
             l_raw = l_val.Remove(0I, 14I)
             ' Cuts the data to l_sts bytes. If fewer chars arrived than l_sts announces, Remove
-            ' throws and the Catch below returns False.
+            ' throws and the Catch below cancels the job.
             l_raw = l_raw.Remove(CInt(l_sts * 2), l_raw.Length - CInt(l_sts * 2))   'remove trash offset:
             ' The first data read of a read job starts at offset 0. Its data is kept as the port
             ' header, and its first UInt16 gives the total size, which becomes the new progress
@@ -744,9 +744,10 @@ Friend Class CHartBlockTransfer
                 Return False
             End If
         Catch exc As Exception
-            ' ReadAsyncEvent handles False the same way whether it came from an exception or from
-            ' the end of the data: it closes the port and reports Success.
-            Return False
+            ' An exception ends the job as a transfer error. True is returned so ReadAsyncEvent
+            ' does not start the close sequence that reports Success.
+            Me.CancelJob(eJobFinishedReason.TranfserError)
+            Return True
         End Try
         Return True
     End Function
@@ -809,7 +810,7 @@ Friend Class CHartBlockTransfer
                 Case eStates.Transfer
                     m_JobCtrl.State = eStates.ClosePort
                     If m_JobDef.PortNo = 129 Then
-                        SendCommand_112_Write(eFct.ReadyToClose, 0I, "")
+                        SendCommand_112_Write(eFct.ReadyToClose, CInt(m_JobCtrl.DataString.Length \ 2), m_JobCtrl.DataString)
                     Else
                         SendCommand_112_Read(eFct.ReadyToClose, 0I)
                     End If
