@@ -265,6 +265,8 @@ Class CInternalTest
                 ' item has been read.
                 If a_args.ResponseCode(0) = 8 Then
                     SetState(eState.ReadTestResult)
+                Else
+                    SetState(eState.NoAction)
                 End If
 
             Case Else
