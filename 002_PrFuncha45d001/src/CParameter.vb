@@ -554,10 +554,10 @@ Partial Public Class CParameter
     '       Tasks:     Auswertung der Auswahl der Context-Menu-Dialoge
     Private Sub ContextMenuExecuted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles m_MenuItemLower.Click, m_MenuItemDefault.Click, m_MenuItemUpper.Click
         Try
-            ' The index is the item's position in ContextMenu1. The cases assume the order
-            ' default, lower, upper as built in UpdateParameter.
-            Select Case CType(sender, MenuItem).Index
-                Case 0 'Letztbestellung
+            ' The clicked item is matched by reference, since its position in ContextMenu1
+            ' depends on which items UpdateParameter added.
+            Select Case True
+                Case ReferenceEquals(sender, m_MenuItemDefault) 'Letztbestellung
                     If m_ParameterType = LibTypesPublic.eParameterType.ComboBox Then
                         ' Setting the selection here raises SelectedIndexChanged. Because no
                         ' update is in progress, this raises ValueChanged.
@@ -569,10 +569,10 @@ Partial Public Class CParameter
                     Else
                         TextBox1.Text = m_DefaultValue
                     End If
-                Case 1
+                Case ReferenceEquals(sender, m_MenuItemLower)
                     ' kleinster Wert
                     TextBox1.Text = m_MinValue
-                Case 2
+                Case ReferenceEquals(sender, m_MenuItemUpper)
                     ' größter Wert
                     TextBox1.Text = m_MaxValue
 
