@@ -94,7 +94,7 @@ Friend Class CPassWord
 
                 ' The item list is rebuilt for the new language, so the selection is saved and
                 ' restored. With nothing selected, the default is supervisor (1) when connected
-                ' and index 2 when offline.
+                ' and index 2 when offline, or the last item when the list is shorter.
                 nCmbSelectedIndex = ComboBox1.SelectedIndex
 
                 'Access rights are coded into the server's and the device's user interface.
@@ -142,6 +142,7 @@ Friend Class CPassWord
                     lblNewPassword.Text = .GetEntry("MethodPasswords_NewPassword")
                     lblConfirmPassword.Text = .GetEntry("MethodPasswords_ConfirmPassword")
                 End If
+                If nCmbSelectedIndex >= ComboBox1.Items.Count Then nCmbSelectedIndex = ComboBox1.Items.Count - 1
                 ComboBox1.SelectedIndex = nCmbSelectedIndex
             End With
 
