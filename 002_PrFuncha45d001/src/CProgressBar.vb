@@ -66,6 +66,7 @@ Public Class CProgressBar
             End If
 
             lblPercent.Visible = Value
+            Me.lblActualValue.Width = CInt(Me.Panel1.Width * (m_IntValue / 100))
         End Set
     End Property
 
