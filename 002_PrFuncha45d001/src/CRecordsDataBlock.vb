@@ -233,11 +233,11 @@ Friend Class CRecordsDataBlock
             Dim Hdr(BLOCK_HEADER_LENGTH - 1) As Byte
             Dim DataLen As Int16
             fs.Position = a_Off
-            fs.Read(Hdr, 0, BLOCK_HEADER_LENGTH)
+            If fs.Read(Hdr, 0, BLOCK_HEADER_LENGTH) <> BLOCK_HEADER_LENGTH Then CreateBlock(Nothing, 0) : Exit Sub
             DataLen = BitConverter.ToInt16(Hdr, 10)
             ReDim Preserve Hdr(BLOCK_HEADER_LENGTH + DataLen - 1)
             fs.Position = a_Off + BLOCK_HEADER_LENGTH
-            fs.Read(Hdr, BLOCK_HEADER_LENGTH, DataLen)
+            If fs.Read(Hdr, BLOCK_HEADER_LENGTH, DataLen) <> DataLen Then CreateBlock(Nothing, 0) : Exit Sub
             CreateBlock(Hdr, 0)
         Catch objException As Exception
             CreateBlock(Nothing, 0)
@@ -419,7 +419,6 @@ Friend Class CRecordsDataBlock
                 End Select
 
                 CreateBlock(Arr, 0)
-                m_BlockInvalid = False
             End If
         Catch objException As Exception
             m_BlockInvalid = True
@@ -602,7 +601,7 @@ Friend Class CRecordsDataBlock
         ' leading bytes plus this buffer.
         Dim Buf(SIZE_OF_NUMERIC_AND_ANALOG_DATA) As Byte
 
-        If m_DataPortion.Length < 6 + Buf.Length Or m_BlockInvalid Or (m_BlockHeader.BlockIdentification <> eBlockID.AnalisisData) Then Return False
+        If m_BlockInvalid OrElse (m_BlockHeader.BlockIdentification <> eBlockID.AnalisisData) OrElse m_DataPortion.Length < 6 + Buf.Length Then Return False
 
         ' Measurement values start at data byte 6. Bytes 4-5 hold the spectrum offset used by the
         ' SAnalogSignal overload.
@@ -743,11 +742,11 @@ Friend Class CRecordsDataBlock
             If a_arr Is Nothing Then m_BlockInvalid = True : Exit Sub
             ' All 16 header bytes must be present before any header field is read.
             If (a_Off + BLOCK_HEADER_LENGTH) <= a_arr.Length Then
-                m_BlockHeader.BlockIdentification = BitConverter.ToInt16(a_arr, 0)
-                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, 2)
-                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, 6)
-                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, 10)
-                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, 12)
+                m_BlockHeader.BlockIdentification = BitConverter.ToInt16(a_arr, a_Off + 0)
+                m_BlockHeader.TimeStamp_ms = BitConverter.ToInt32(a_arr, a_Off + 2)
+                m_BlockHeader.TimeStamp_days = BitConverter.ToInt32(a_arr, a_Off + 6)
+                m_BlockHeader.DataLength = BitConverter.ToInt16(a_arr, a_Off + 10)
+                m_BlockHeader.Unused = BitConverter.ToInt32(a_arr, a_Off + 12)
             Else : m_BlockInvalid = True : Exit Sub
             End If
 
@@ -764,7 +763,7 @@ Friend Class CRecordsDataBlock
 
                 Case eBlockID.ConversionData
                     If m_BlockHeader.DataLength < 4 Then Len16 = m_BlockHeader.DataLength : m_BlockInvalid = True : Exit Sub
-                    NumPts = BitConverter.ToInt16(a_arr, BLOCK_HEADER_LENGTH)
+                    NumPts = BitConverter.ToInt16(a_arr, a_Off + BLOCK_HEADER_LENGTH)
                     ' This accepts 0..30 points, while the conversion reader later accepts only 0
                     ' or 2..30.
                     If (NumPts > MAXI_POINT_NUMBER_IN_CONVERSION_TABLE) Or (NumPts < 0) Then m_BlockInvalid = True : Exit Sub
@@ -774,7 +773,7 @@ Friend Class CRecordsDataBlock
                 Case eBlockID.EmptySpectrumData
                     If m_BlockHeader.DataLength < 20 Then m_BlockInvalid = True : Exit Sub
                 Case eBlockID.AnalisisData
-                    val16 = BitConverter.ToInt16(a_arr, BLOCK_HEADER_LENGTH)
+                    val16 = BitConverter.ToInt16(a_arr, a_Off + BLOCK_HEADER_LENGTH)
                     ' The first Int16 of an analysis block's data must be at least DataLength, or
                     ' the block is rejected.
                     If val16 < m_BlockHeader.DataLength Then m_BlockInvalid = True : Exit Sub
