@@ -11,15 +11,18 @@ Friend Class CSetupInfo
 
     End Sub
 
+    Private m_TextOnly As Boolean
+
     ''' <summary>
-    ''' True hides ListView1 so that only the text box shows. The value is read back from the list's
-    ''' visibility, so it is not stored separately.
+    ''' True hides ListView1 so that only the text box shows. The value is kept in a field, since the
+    ''' list's visibility reads False until the form is shown.
     ''' </summary>
     Public Property TextOnly() As Boolean
         Get
-            TextOnly = Not Me.ListView1.Visible
+            TextOnly = m_TextOnly
         End Get
         Set(ByVal Value As Boolean)
+            m_TextOnly = Value
             Me.ListView1.Visible = Not Value
         End Set
     End Property
