@@ -42,7 +42,9 @@ Class CShowPrmBitMap
 
             With PictureBox1
                 Try
+                    Dim OldImage As System.Drawing.Image = .Image
                     .Image = Bitmap.FromFile(FileName)
+                    If (OldImage IsNot Nothing) Then OldImage.Dispose()
                     Me.Visible = True
                     Result = True
 
