@@ -56,7 +56,9 @@ Class CShowPrmBitMapAndText
                     FileName = AppEnvironment.AppPath & "\Resources\PrivateImages\" & FileName
                     FileName = FileName.Replace("\", "/")
 
+                    Dim OldImage As System.Drawing.Image = .Image
                     .Image = Bitmap.FromFile(FileName)
+                    If (OldImage IsNot Nothing) Then OldImage.Dispose()
                     .Visible = True
 
                 End If
