@@ -899,7 +899,7 @@ Public Class CSpectrumDisplay
 
     Public Sub DrawSpectrum(ByVal a_WhichSpectrum As EnSpectrumType, ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, ByVal a_ES As CDeviceTrendStructures.SEmptySpectrum, ByVal a_AS As CDeviceTrendStructures.SAnalogSignal, ByVal a_Num As CDeviceTrendStructures.SNumericalData)
 
-        ' Errors while converting or drawing are caught and dropped, and the caller is not told.
+        ' Errors while converting or drawing are passed on to the caller.
         Try
             'convert the spectrum to SSpectData
             Dim l_SpcData As SSpectData = GetSpData(a_Cfg, a_ES, a_AS, a_Num)
@@ -907,10 +907,13 @@ Public Class CSpectrumDisplay
             Dim l_Signals As SSpectSignals = GetSpSignals(l_SpcData, a_ES, a_AS)
             DrawSpectrum(a_WhichSpectrum, l_SpcData, l_Signals)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
     Public Sub UpdateSpectrum(ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, ByVal a_ES As CDeviceTrendStructures.SEmptySpectrum, ByVal a_AS As CDeviceTrendStructures.SAnalogSignal, ByVal a_Num As CDeviceTrendStructures.SNumericalData)
+        Dim l_OldData As SSpectData = m_SpectInternal
+        Dim l_OldSignals As SSpectSignals = m_SpectSignals
 
         Try
             'convert the spectrum to SSpectData
@@ -920,6 +923,9 @@ Public Class CSpectrumDisplay
 
             UpdateSpectrum(l_SpcData, l_Signals)
         Catch ex As Exception
+            m_SpectInternal = l_OldData
+            m_SpectSignals = l_OldSignals
+            Throw
         End Try
     End Sub
 
