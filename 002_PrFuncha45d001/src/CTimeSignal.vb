@@ -321,11 +321,13 @@ Public Class CTimeSignal
             ' sigField holds one Int16 per line, two bytes each, read in the machine's byte order
             ' by BitConverter. For example, 1024 bytes give 512 lines (0-511); with an odd length
             ' the last byte is ignored.
-            ReDim SpectSignals.espCmplx(l_timeSignal.sigField.Length \ 2 - 1)
+            If Not l_timeSignal.sigField Is Nothing Then
+                ReDim SpectSignals.espCmplx(l_timeSignal.sigField.Length \ 2 - 1)
 
-            For nLineSpectra = 0 To l_timeSignal.sigField.Length \ 2 - 1
-                SpectSignals.espCmplx(nLineSpectra) = System.BitConverter.ToInt16(l_timeSignal.sigField, nLineSpectra * 2)
-            Next
+                For nLineSpectra = 0 To l_timeSignal.sigField.Length \ 2 - 1
+                    SpectSignals.espCmplx(nLineSpectra) = System.BitConverter.ToInt16(l_timeSignal.sigField, nLineSpectra * 2)
+                Next
+            End If
             ' The series is dropped and rebuilt each update so points from earlier records do not
             ' pile up.
             Me.C1Chart1.ChartGroups.Group0.ChartData.SeriesList.Clear()
@@ -431,6 +433,7 @@ Public Class CTimeSignal
                         MaxAmplitude = Convert.ToInt32(m_MaxYScrollValueInCurrentRecordingFile)
                     End If
 
+                    Me.C1Chart1.ChartArea.PlotArea.AlarmZones.Clear()
                     Me.C1Chart1.ChartArea.PlotArea.AlarmZones.AddNewZone() ' adding alarm zone to plot area
                     C1Chart1.ChartArea.PlotArea.AlarmZones(0).BackColor = System.Drawing.Color.Transparent
                     C1Chart1.ChartArea.PlotArea.AlarmZones(0).ForeColor = System.Drawing.Color.Blue
@@ -578,6 +581,7 @@ Public Class CTimeSignal
             Dim index As Integer
             Dim NumericalData As CDeviceTrendStructures.SNumericalData = m_TrendContainer.GetNumericalData(m_TrendContainer.Count - 1)
 
+            Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Clear()
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.AddNewSeries() ' add a series for threshold level
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).LineStyle.Color = Drawing.Color.Violet
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).SymbolStyle.Shape = SymbolShapeEnum.None

@@ -510,6 +510,11 @@ Namespace C1.Win.C1Chart
             List.Add(z)
             Return z
         End Function
+        Public Sub Clear()
+            If List.Count = 0 Then Return
+            List.Clear()
+            m_Chart.Touch()
+        End Sub
         Default Public ReadOnly Property Item(ByVal index As Integer) As AlarmZone
             Get
                 Return List(index)
