@@ -971,6 +971,15 @@ Public Class CTrendContainer
         Else
             ' Display a responsive message if the private dialogs are disabled
             m_env.ShowMessage(m_Translator.GetEntry("msg_PrivateDialogDisabled"), m_Translator.GetEntry("Ctrl_ExportImport"), MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            m_RecordingRunning = False
+            Me.CAuxRecordingPanel1.UnpressRecord()
+            Me.lbl_StartCyclicUpdate.Visible = True
+            Me.lbl_PbInterval.Enabled = True
+            Me.nud_PlaybackInterval.Enabled = True
+            Me.btn_LoadFile.Enabled = True
+            Me.btn_ClearAllData.Enabled = True
+            Me.btn_SaveFile.Enabled = m_RecordDataAvailable
+            Me.SetRecordingBarEnabledState()
         End If
     End Sub
 
@@ -1136,7 +1145,7 @@ Public Class CTrendContainer
         If tbx_ActualBlock.Text = "-1" Then
             tbx_ActualBlock.Text = ""
         End If
-        If Not (IsNumeric(Me.tbx_ActualBlock.Text)) Then
+        If Not (Int16.TryParse(Me.tbx_ActualBlock.Text, BlockNo)) Then
             tbx_ActualBlock.Text = "0"
         End If
 
