@@ -298,10 +298,16 @@ Public Class CTrendControl
           Dim iX As Integer = CInt(X)
           For i_trend As Integer = 0 To m_TrendCollection.Trends.Length - 1
             If (m_TrendCollection.Trends(i_trend).Name = (CType(DataSeries.Tag, String))) Then
-              ' IIf evaluates both branches, so TimeStamps(iX) is read even in block-number mode.
+              ' TimeStamps(iX) is read only in time-stamp mode.
               ' A missing index throws, and the tooltip is left unchanged.
+              Dim XText As String
+              If m_TrendMode = e_TrendMode.etm_ShowBlockNumbers Then
+                XText = iX.ToString
+              Else
+                XText = m_TrendCollection.TimeStamps(iX).ToString("HH:mm:ss")
+              End If
               e.TooltipText = (CType(DataSeries.Tag, String)) & vbNewLine & _
-                                      "X: " & IIf(m_TrendMode = e_TrendMode.etm_ShowBlockNumbers, iX.ToString, m_TrendCollection.TimeStamps(iX).ToString("HH:mm:ss")) & vbNewLine & _
+                                      "X: " & XText & vbNewLine & _
                                       "Y: " & m_TrendCollection.Trends(i_trend).Values(iX).ToString("0.###")
             End If
           Next
