@@ -405,8 +405,8 @@ Public Class CUpDownEmptySpectrum
     ''' Keeps the local copy in step with argument 28 after an external update.
     ''' </summary>
     Private Sub DataToExternalControlUpdated() Handles MyBase.UpdateDataToExternalControlFinished
-        SetButtonsState()
         m_ES_DTMRawData = FunctionArguments(28).Value
+        SetButtonsState()
     End Sub
 
     Private Sub DataFromExternalControlUpdated() Handles MyBase.UpdateDataFromExternalControlFinished
