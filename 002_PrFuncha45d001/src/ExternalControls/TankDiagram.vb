@@ -165,6 +165,7 @@ Public Class TankDgmPixBox
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
+        TimerAffiche.Stop()
         If Label.Visible = True Then
             Label.Visible = False
             TimerAffichePlus.Stop()
@@ -189,7 +190,7 @@ Public Class TankDgmPixBox
         Label.Visible = False
     End Sub
 
-    Protected Sub Dispose(ByVal disposing As Boolean)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
 
         If TimerAffiche IsNot Nothing Then
             TimerAffiche.Dispose()
@@ -281,9 +282,14 @@ Public Class TankDgmPixBox
 
         ' ImagePath must have been set, since m_bmp sizes the shading bitmap. Both working bitmaps
         ' are re-created on every call, so m_bmp4 always matches the current control size.
+        If myGraphics1 IsNot Nothing Then myGraphics1.Dispose()
+        If myGraphics2 IsNot Nothing Then myGraphics2.Dispose()
+        If m_bmp2 IsNot Nothing Then m_bmp2.Dispose()
         m_bmp2 = New Bitmap(Me.m_bmp.Width, Me.m_bmp.Height)
+        If m_bmp4 IsNot Nothing Then m_bmp4.Dispose()
         m_bmp4 = New Bitmap(Me.Width, Me.Height)
         ' Make a clone of the bitmap to prevent changing it.
+        If m_bmp3 IsNot Nothing Then m_bmp3.Dispose()
         m_bmp3 = m_bmp.Clone()
         myGraphics1 = Graphics.FromImage(Me.m_bmp2)
         myGraphics2 = Graphics.FromImage(Me.m_bmp4)
@@ -339,10 +345,12 @@ Public Class TankDgmPixBox
         ' UpdateTank must have run first, since the tick arrays are only set there. Each label is
         ' drawn 8 px above its tick row, to the right of the 5 px tick.
         For i = 0 To Me._PixelTickPositions.Length - 1
-            ' Draw the tick line next to the scale
-            myGraphics2.DrawLine(New Pen(Color.Black, 1), Me.m_bmp4.Width - SCALE_WIDTH, Me._PixelTickPositions(i), Me.m_bmp4.Width - SCALE_WIDTH + 5, Me._PixelTickPositions(i))
-            ' Draw the tick value next to the scale
-            myGraphics2.DrawString(Me._TickLabels(i), New Font("Arial", 6), New SolidBrush(Color.Black), Width - SCALE_WIDTH + 6, Me._PixelTickPositions(i) - 8)
+            Using tickPen As New Pen(Color.Black, 1), tickFont As New Font("Arial", 6), tickBrush As New SolidBrush(Color.Black)
+                ' Draw the tick line next to the scale
+                myGraphics2.DrawLine(tickPen, Me.m_bmp4.Width - SCALE_WIDTH, Me._PixelTickPositions(i), Me.m_bmp4.Width - SCALE_WIDTH + 5, Me._PixelTickPositions(i))
+                ' Draw the tick value next to the scale
+                myGraphics2.DrawString(Me._TickLabels(i), tickFont, tickBrush, Width - SCALE_WIDTH + 6, Me._PixelTickPositions(i) - 8)
+            End Using
         Next
 
 
