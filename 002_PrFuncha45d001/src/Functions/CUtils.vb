@@ -422,7 +422,7 @@ Public Class CUtils
 
             Try
 
-                l_value = Convert.ToDouble(a_args(1))
+                l_value = Convert.ToDouble(a_args(1).Value)
                 tempLong = l_value
                 l_value = l_value / CDbl(86400)
                 ' Int rounds toward negative infinity, so -1 gives "-1D  23H  59'  59'' ".
