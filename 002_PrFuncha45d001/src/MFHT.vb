@@ -192,9 +192,9 @@ Module MFHT
             End If
         Next Tmp_I
         If a_Cpl Then ' komplex, also beinhaltet es auch negative frequenzen
-            ' Walks down from a_nDftVal-a_Sta-1 to a_nDftVal-a_Sto, e.g. 501 to 412 for a_nDftVal
-            ' 512, a_Sta 10, a_Sto 100.
-            For Tmp_I = a_nDftVal - a_Sta - 1 To a_nDftVal - a_Sto Step -1
+            ' Walks down from a_nDftVal-a_Sta to a_nDftVal-a_Sto, e.g. 502 to 412 for a_nDftVal
+            ' 512, a_Sta 10, a_Sto 100. Bin 0 has no mirror, so the walk starts at bin 1 at most.
+            For Tmp_I = a_nDftVal - Math.Max(a_Sta, 1) To a_nDftVal - a_Sto Step -1
                 ' Berechnung der Frequenzbins, die als Rauschen gemessen werden.... (Breite: realHeightIndex+/-n)
                 If Math.Abs(a_nDftVal - Tmp_I - a_RealHeightIndex) <= 1 And a_RealHeightAmp > a_minPeakReq << 1 Then
                     Tmp_S = 2
