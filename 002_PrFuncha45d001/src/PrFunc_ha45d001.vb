@@ -171,14 +171,13 @@ Public Class CRecordingIntervalTrend
                     'get the time between the current rocord i and the preceding record (i-1)
                     Dim t As Double = GetTimeStamp_ms(m_TrendContainer.GetTimeStamp(i))
                     Dim t_1 As Double = GetTimeStamp_ms(m_TrendContainer.GetTimeStamp(i - 1))
-                    If t > t_1 Then
+                    If t >= t_1 Then
                         Interval = (t - t_1)
                     Else
-                        ' Any t not greater than t_1, including an equal one, is counted as
-                        ' passing midnight. Example: t_1 = 86,390,000 (23:59:50) and t =
-                        ' 10,000 (00:00:10) give 86,400,000 - 86,390,000 + 10,000 = 20,000 ms,
-                        ' which is 20 s. Only the time of day is compared, so whole days
-                        ' between records do not show.
+                        ' Any t less than t_1 is counted as passing midnight. Example: t_1 =
+                        ' 86,390,000 (23:59:50) and t = 10,000 (00:00:10) give 86,400,000 -
+                        ' 86,390,000 + 10,000 = 20,000 ms, which is 20 s. Only the time of day
+                        ' is compared, so whole days between records do not show.
                         Interval = (86400000 - t_1 + t) 'Case when the time passes midnight
                     End If
 
@@ -242,7 +241,7 @@ Public Class CRecordingIntervalTrend
                 'get the time between the current rocord i and the preceding record (i-1)
                 Dim t As Double = GetTimeStamp_ms(m_TrendContainer.GetTimeStamp(i))
                 Dim t_1 As Double = GetTimeStamp_ms(m_TrendContainer.GetTimeStamp(i - 1))
-                If t > t_1 Then
+                If t >= t_1 Then
                     Interval = (t - t_1)
                 Else
                     ' Same midnight rule as in UpdateControl; keep both copies in step.
