@@ -91,7 +91,9 @@ Partial Public Class CCalibrationPoint
     ReDim m_Prms(0)
     InitializeComponent()
 
-    m_Prms(0).TextBox1.Text = Me.FunctionArguments(2).DefaultValue
+    If Not m_Prms(0) Is Nothing Then
+      m_Prms(0).TextBox1.Text = Me.FunctionArguments(2).DefaultValue
+    End If
 
 
   End Sub
