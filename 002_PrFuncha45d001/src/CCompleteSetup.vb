@@ -197,10 +197,18 @@ Public Class CCompleteSetup
 
             ' A failure to load an icon is swallowed, and the icons after the failing one keep
             ' their previous images.
+            Dim OldImage1 As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = Image.FromFile(CStr(AppPath & f1).Replace("\", "/"))
+            If (OldImage1 IsNot Nothing) Then OldImage1.Dispose()
+            Dim OldImage2 As System.Drawing.Image = PictureBox2.Image
             PictureBox2.Image = Image.FromFile(CStr(AppPath & f2).Replace("\", "/"))
+            If (OldImage2 IsNot Nothing) Then OldImage2.Dispose()
+            Dim OldImage3 As System.Drawing.Image = PictureBox3.Image
             PictureBox3.Image = Image.FromFile(CStr(AppPath & f3).Replace("\", "/"))
+            If (OldImage3 IsNot Nothing) Then OldImage3.Dispose()
+            Dim OldImage4 As System.Drawing.Image = PictureBox4.Image
             PictureBox4.Image = Image.FromFile(CStr(AppPath & f4).Replace("\", "/"))
+            If (OldImage4 IsNot Nothing) Then OldImage4.Dispose()
 
         Catch ex As Exception
 

@@ -832,7 +832,9 @@ Partial Friend Class CMethodConversionSetup
 
             Dim curAppPath As String = Me.AppEnvironment.AppPath + "\Resources\PrivateImages\"
             ' Any load failure, including a missing file, hides the picture instead of raising.
+            Dim OldImage As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = System.Drawing.Image.FromFile((curAppPath + a_FileName).Replace("\", "/"))
+            If (OldImage IsNot Nothing) Then OldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As Exception
             PictureBox1.Visible = False

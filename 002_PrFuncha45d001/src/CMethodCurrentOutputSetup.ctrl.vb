@@ -218,7 +218,9 @@ Partial Friend Class CMethodCurrentOutputSetup_2
         Dim ImageDir As String
         Try
             ImageDir = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
+            Dim OldImage As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = Image.FromFile((ImageDir & a_FileName).Replace("\", "/"))
+            If (OldImage IsNot Nothing) Then OldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As System.Exception
             PictureBox1.Visible = False

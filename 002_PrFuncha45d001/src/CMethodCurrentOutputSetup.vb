@@ -209,7 +209,9 @@ Partial Friend Class CMethodCurrentOutputSetup
             Dim l_ImagesPath As String = Me.AppEnvironment.AppPath & "\Resources\PrivateImages\"
 
             ' Any failure, including an empty ImageFile, hides the picture instead of throwing.
+            Dim OldImage As System.Drawing.Image = Me.PictureBox1.Image
             Me.PictureBox1.Image = System.Drawing.Image.FromFile((l_ImagesPath & a_FileName).Replace("\", "/"))
+            If (OldImage IsNot Nothing) Then OldImage.Dispose()
             PictureBox1.Visible = True
         Catch l_Excp As Exception
             PictureBox1.Visible = False

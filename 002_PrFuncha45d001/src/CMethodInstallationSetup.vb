@@ -245,7 +245,9 @@ Partial Friend Class CMethodInstallationSetup
         Try
             Dim ImageDir As String
             ImageDir = AppEnvironment.AppPath & "\Resources\PrivateImages\"
+            Dim OldImage As System.Drawing.Image = PictureBox1.Image
             PictureBox1.Image = Image.FromFile(String.Concat(ImageDir, a_FileName).Replace("\", "/"))
+            If (OldImage IsNot Nothing) Then OldImage.Dispose()
             PictureBox1.Visible = True
         Catch ex As Exception
             PictureBox1.Visible = False
