@@ -18,6 +18,11 @@ Public Class BlockJobsTests
             Assert.Equal({"1", "Sensor", "Ready", "On"}, Enumerable.Range(0, 4).Select(Function(c) CStr(records.FG.Rows(1)(c))))
             Assert.EndsWith(" °C", CStr(records.FG.Rows(1)(6)))
             Assert.StartsWith("1000", s.Stored("Error log data"))
+            ' The log read under a culture with other date separators opens again with its rows.
+            Assert.True(s.Frame.GuiControl.CloseFunction())
+            s.Frame.Dtm.Store("Error log time").Value = s.Stored("Error log time").Replace("/", ".")
+            records = CType(s.Open("Error records"), CErrorRecords)
+            Assert.Equal("Sensor", CStr(records.FG.Rows(1)(1)))
 
             s.Answers.Enqueue(DialogResult.Yes)                            ' the DTM asks before the device is reset
             records.btnClearErrors.PerformClick()

@@ -23,6 +23,13 @@ Public Class CParameterTests
             args(0).ParameterFlags = 0
             prm.UpdateParameter(args, env, True)
             Assert.False(prm.PrmInvalid)
+            ' Without a numeric default the menu holds the range's limits only; each gives its own.
+            CType(args(0), CFunctionArgument).Range = "2..9"
+            prm.UpdateParameter(args, env, True)
+            prm.ContextMenu1.MenuItems(0).PerformClick()
+            Assert.Equal("2", box.Text)
+            prm.ContextMenu1.MenuItems(1).PerformClick()
+            Assert.Equal("9", box.Text)
         End Using
     End Sub
 

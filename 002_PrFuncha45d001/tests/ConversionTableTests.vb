@@ -88,6 +88,11 @@ Public Class ConversionTableTests
                 Assert.Equal({30.0, 300.5}, {CDbl(grid.Item(30, 1)), CDbl(grid.Item(30, 2))})
                 table.btnAccept.PerformClick()
                 Assert.Equal({"30", "30", "300.5"}, {s.Stored("Table size"), s.Stored("L_29"), s.Stored("V_29")})
+                ' Over the longer table, the falling line leaves its point as it was.
+                s.FileNames.Enqueue(falling)
+                table.ButtonImport.PerformClick()
+                table.btnAccept.PerformClick()
+                Assert.Equal({"30", "4", "40.5"}, {s.Stored("Table size"), s.Stored("L_3"), s.Stored("V_3")})
 
                 table.btn_DeleteTable.PerformClick()
                 s.FileNames.Enqueue(falling)

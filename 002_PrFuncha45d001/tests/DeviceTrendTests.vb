@@ -280,6 +280,18 @@ Public Class DeviceTrendTests
             Assert.Equal(28, l_Counts.Count(Function(c) c.TrimEnd().EndsWith("[0]")))
             Assert.Empty(s.Errors)
         End Using
+
+        ' Two blocks of the same time are 0 s apart, not a day.
+        Dim l_Same As New TrendFile()
+        l_Same.Settings(l_Times(0))
+        l_Same.Block(TrendFile.ID_ANALYSIS, l_Times(0), TrendFile.Analysis(1000, 4, 100, 0))
+        l_Same.Block(TrendFile.ID_ANALYSIS, l_Times(0), TrendFile.Analysis(1000, 4, 100, 0))
+        l_Same.Save(m_Folder.File("same.dat"))
+        Using s As New DtmSession(False)
+            Dim trend As CTrendContainer = OpenTrend(s)
+            Load(s, trend, m_Folder.File("same.dat"))
+            Assert.Equal({0.0, 0}, Values(OpenView(Of CRecordingIntervalTrend)(trend, "Recording Interval Trend").CTrendControl1.C1Chart1, 0))
+        End Using
     End Sub
 
     <Fact>
