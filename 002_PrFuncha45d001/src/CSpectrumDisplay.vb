@@ -517,12 +517,8 @@ Public Class CSpectrumDisplay
     ''' <summary>
     '''<para> <b><u>DrawTriangle</u></b> </para>
     '''<para><b>Parameter:</b> </para>
-    '''<para><b>d<b>Parameter:</b></a_Graphics
-    '''<para>m_CustomLineThicknessr.</a_Brushh
-    '''<para>m_CustomLineThickness.a_X
-    '''<para>m_CustomLineThickness.a_Y
-    '''<para>m_CustomLineThickness.a_Size</br></para>
-    '''<para><b>Description:</b>i:ms the triangle</para>
+    '''<para>a_Graphics As Graphics, a_Brush As Brush, a_X As Integer, a_Y As Integer, a_Size As Integer</para>
+    '''<para><b>Description:</b>Draws the triangle</para>
     ''' </summary>
     ''' <CreatedBy></CreatedBy>
     ''' <ChangedBy></ChangedBy>
@@ -866,7 +862,7 @@ Public Class CSpectrumDisplay
     ''' <summary>
     '''<para> <b><u>DrawSpectrum</u></b> </para>
     '''<para><b>Parameter:</b></para>
-    '''<para>m_CustomLineThickness.a_WhichSpectrumm_CustomLineThickness.EnSpectrumType()m_CustomLineThicknessm_CustomLineThickness.a_SpectDatam_CustomLineThicknessm_CustomLineThickness.SSpectDatam_CustomLineThicknessm_CustomLineThickness.a_SpectSignalsm_CustomLineThicknessm_CustomLineThickness.SSpectSignals</para>
+    '''<para>a_WhichSpectrum As EnSpectrumType, a_SpectData As SSpectData, a_SpectSignals As SSpectSignals</para>
     '''<para><b>Description:</b>Draws the spectrum</para>
     ''' </summary>
     ''' <CreatedBy></CreatedBy>
@@ -932,7 +928,7 @@ Public Class CSpectrumDisplay
     ''' <summary>
     '''<para> <b><u>UpdateSpectrum</u></b> </para>
     '''<para><b>Parameter:</b></para>
-    '''<para><b>m_CustomLineThickness.a_SpectDatam_CustomLineThicknessm_CustomLineThickness.SSpectDatam_CustomLineThicknessm_CustomLineThickness.a_SpectSignalsm_CustomLineThicknessm_CustomLineThickness.SSpectSignals</para>
+    '''<para>a_SpectData As SSpectData, a_SpectSignals As SSpectSignals</para>
     '''<para><b>Description:</b>Update the spectrum</para>
     ''' </summary>
     ''' <CreatedBy></CreatedBy>
@@ -992,7 +988,7 @@ Public Class CSpectrumDisplay
     ''' <summary>
     '''<para> <b><u>ShowHelp</u></b> </para>
     '''<para><b>Parameter:</b></para>
-    '''<para><c-i>a_showm_CustomLineThicknessBooleanm_CustomLineThickness</c-i></para>
+    '''<para>a_show As Boolean</para>
     '''<para><b>Description:</b>Show the help</para>
     ''' </summary>
     ''' <CreatedBy></CreatedBy>
