@@ -896,15 +896,11 @@ Public Class CSpectrumDisplay
     Public Sub DrawSpectrum(ByVal a_WhichSpectrum As EnSpectrumType, ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, ByVal a_ES As CDeviceTrendStructures.SEmptySpectrum, ByVal a_AS As CDeviceTrendStructures.SAnalogSignal, ByVal a_Num As CDeviceTrendStructures.SNumericalData)
 
         ' Errors while converting or drawing are passed on to the caller.
-        Try
-            'convert the spectrum to SSpectData
-            Dim l_SpcData As SSpectData = GetSpData(a_Cfg, a_ES, a_AS, a_Num)
-            'convert the signal
-            Dim l_Signals As SSpectSignals = GetSpSignals(l_SpcData, a_ES, a_AS)
-            DrawSpectrum(a_WhichSpectrum, l_SpcData, l_Signals)
-        Catch ex As Exception
-            Throw
-        End Try
+        'convert the spectrum to SSpectData
+        Dim l_SpcData As SSpectData = GetSpData(a_Cfg, a_ES, a_AS, a_Num)
+        'convert the signal
+        Dim l_Signals As SSpectSignals = GetSpSignals(l_SpcData, a_ES, a_AS)
+        DrawSpectrum(a_WhichSpectrum, l_SpcData, l_Signals)
     End Sub
 
     Public Sub UpdateSpectrum(ByVal a_Cfg As CDeviceTrendStructures.SConfiguration, ByVal a_ES As CDeviceTrendStructures.SEmptySpectrum, ByVal a_AS As CDeviceTrendStructures.SAnalogSignal, ByVal a_Num As CDeviceTrendStructures.SNumericalData)
