@@ -388,7 +388,7 @@ Partial Public Class CErrorTrendArea
         Static l_Value As Double = 0
         Dim l_ScaleChanged As Boolean = l_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale
         ' A zoom change recomputes the labels for the new visible range and refits the trend axis.
-        If l_Scale <> C1Chart1.ChartArea.AxisY.ScrollBar.Scale Then
+        If l_ScaleChanged Then
             l_Scale = C1Chart1.ChartArea.AxisY.ScrollBar.Scale
             RedrawValueLabels()
             CErrorTrendArea_Resize(Nothing, New System.EventArgs)
