@@ -586,8 +586,6 @@ Public Class CTimeSignal
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).LineStyle.Color = Drawing.Color.Violet
             Me.C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).SymbolStyle.Shape = SymbolShapeEnum.None
 
-            C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).X.Clear()
-            C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).Y.Clear()
             ' 0 To 510 adds 511 points, ending at index 510.
             For index = 0 To 510
                 C1Chart1.ChartGroups.Group1.ChartData.SeriesList.Item(0).X.Add(index)
