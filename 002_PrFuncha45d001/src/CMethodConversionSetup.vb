@@ -575,15 +575,16 @@ Partial Friend Class CMethodConversionSetup
             End If
 
 
-            ' Read before the first conversion so the initial table can start from the same
-            ' previous unit.
-            TableSize = FunctionArguments(Len_Unit_Hmi).IntValue
+            ' Read before the first conversion so both tables start from the same previous unit.
+            ' The length unit read it before converting the geometry above.
+            If a_unit <> eConversionTableHeader.LengthUnit Then TableSize = FunctionArguments(Len_Unit_Hmi).IntValue
 
             If m_ActualTable.TableSize > 0 Then
                 ReDim args(3 + m_ActualTable.TableSize - 1)
                 args(0) = FunctionArguments(Len_Unit_Table)
                 args(1) = FunctionArguments(Len_Unit_Hart)           ' CurrentUnit
                 args(2) = FunctionArguments(Len_Unit_Hmi)
+                args(2).IntValue = TableSize
 
                 For idx = 0 To m_ActualTable.TableSize - 1
                     ' The row arguments serve as scratch space. After this method they hold the

@@ -270,6 +270,7 @@ Public Class SetupWizardTests
             Dim w As CMethodConversionSetup = CType(s.Open("Conversion setup"), CMethodConversionSetup)
             Press(w, "Next")
             Choose(Row(w, 0), "48")
+            Assert.Equal("1000", s.Stored("L_1"))
             Press(w, "Next")
             Assert.Equal({"500", "cm"}, {DtmSession.Row(w, 88).Value, DtmSession.Row(w, 88).UnitName})
             Press(w, "Next")
