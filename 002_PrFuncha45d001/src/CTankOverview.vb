@@ -295,8 +295,9 @@ Public Class CTankOverview
       Dim ModifiedCorrIndOffset As Double
       Dim correctionPipe As Double
 
-      ' Convert received data to short
-      Dim nEspectruSize As Integer = sigLevel.sigField.Length \ 2
+      ' Convert received data to short. A record without a spectrum gives no samples; the check
+      ' further down then leaves the chart empty.
+      Dim nEspectruSize As Integer = If(sigLevel.sigField Is Nothing, 0, sigLevel.sigField.Length \ 2)
       ' Integer division makes each pair of bytes one Int16 sample, read in machine byte order; an
       ' odd trailing byte is dropped. Example: 1024 bytes give 512 samples, indexes 0 to 511.
       ReDim EspectRec.espCmplx(nEspectruSize - 1)

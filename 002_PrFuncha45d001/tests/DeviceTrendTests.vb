@@ -343,6 +343,14 @@ Public Class DeviceTrendTests
             Assert.Equal("Level [200 cm]", measured.ChartLabels.LabelsCollection(0).Text)
             Assert.Equal(l_First, Values(tank, 0))
             Assert.Equal(l_First, Values(spectrum, 0))
+
+            ' A newest block without a spectrum (offset 65535) leaves the tank overview empty.
+            Dim l_NoSpectrum As Byte() = TrendFile.Analysis(3000, 16, 250)
+            l_NoSpectrum(4) = &HFF : l_NoSpectrum(5) = &HFF
+            l_File.Block(TrendFile.ID_ANALYSIS, START.AddSeconds(6), l_NoSpectrum).Save(m_Folder.File("three.dat"))
+            Load(s, trend, m_Folder.File("three.dat"))
+            Assert.Equal(Convert.ToString(START.AddSeconds(6)), tank.Header.Text)
+            Assert.Empty(Values(tank, 0))
             Assert.Empty(s.Errors)
         End Using
     End Sub
