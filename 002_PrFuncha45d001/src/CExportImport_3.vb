@@ -367,12 +367,12 @@ Public Class CExportImport_3
         ' empty string when no spectrum was read.
         FunctionArguments(ES_STRING).Value = m_EmptySpectrumHex
 
-        argConfigFile.ExportData(a_FileName, _
-                                 reports, _
-                                 txtCommentBlock.Text, _
-                                 Me.FunctionArguments)
-        ' An exception from ExportData is not caught here; it reaches the Catch in StateChanged.
-        Return True
+        ' A file that cannot be created gives False. An exception from ExportData is not caught
+        ' here; it reaches the Catch in StateChanged.
+        Return argConfigFile.ExportData(a_FileName, _
+                                        reports, _
+                                        txtCommentBlock.Text, _
+                                        Me.FunctionArguments)
     End Function
 
     Private Function UploadDataFromFile(ByVal a_FileName As String) As Boolean

@@ -438,7 +438,10 @@ Friend Class CRecordsFile
             If Not a_AppendToFile Then
                 ReDim m_FileInfo(0)
                 m_FileInfo(0).Clear()
-                OpenRecordingFile(0)
+                If Not OpenRecordingFile(0) Then
+                    StartRecording = False
+                    Exit Function
+                End If
             Else
                 ' Appending rebuilds the whole chain from disk. A broken chain is refused
                 ' outright, with no choice offered to the user.
@@ -495,6 +498,7 @@ Friend Class CRecordsFile
             ' An exception anywhere above leaves the recorder NotActive.
             m_RecMode = eRecorderMode.Recorder
             m_RestoreTransactions = True
+            StartRecording = True
 
         Catch ex As Exception
             m_RecMode = eRecorderMode.NotActive
@@ -1457,6 +1461,7 @@ Friend Class CRecordsFile
         Catch ex As Exception
             Return False
         End Try
+        Return True
     End Function
     '-----------------------------------------------------------------------------------------------
     Private Sub WriteToFile(ByVal a_FileOff As Integer, ByVal a_arr() As Byte)
@@ -1826,7 +1831,10 @@ Friend Class CRecordsFile
         '------------------------------------------------------------------------------
         ReDim m_FileInfo(0)
         m_FileInfo(0).Clear()
-        OpenRecordingFile(0)
+        If Not OpenRecordingFile(0) Then
+            ExportData = False
+            Exit Function
+        End If
 
         ' These preset counters are written to the header before any block is added. The
         ' increments AddBlockToFile makes afterwards stay in memory only.
@@ -1889,6 +1897,7 @@ Friend Class CRecordsFile
 
         ' The export is one file holding no analysis blocks, so no rollover can occur.
         m_FileInfo(m_FileInfo.Length - 1).Stream.Close()
+        ExportData = True
 
     End Function
 End Class

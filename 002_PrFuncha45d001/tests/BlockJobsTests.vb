@@ -100,6 +100,18 @@ Public Class BlockJobsTests
     End Sub
 
     <Fact>
+    Public Sub AnExportThatCannotBeWrittenIsReported()
+        Using folder As New TempFolder(), s As New DtmSession()
+            Dim wizard As CExportImport_3 = CType(s.Open("Configuration export and import"), CExportImport_3)
+            wizard.rbActionExport.Checked = True
+            s.FileNames.Enqueue(folder.File("missing/tank.cfg"))
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal({wizard.Translator.GetEntry("ExpImp_ExportError")}, s.Messages)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClearingIsRefusedWithoutServiceAccess()
         Using s As New DtmSession()
             Dim records As CErrorRecords = CType(s.Open("Error records"), CErrorRecords)

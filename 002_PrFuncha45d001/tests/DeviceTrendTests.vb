@@ -87,6 +87,16 @@ Public Class DeviceTrendTests
             Assert.False(trend.btn_SaveFile.Enabled)
             Assert.True(trend.btn_LoadFile.Enabled)
             Assert.Equal("0", s.Stored("Trend recording"))
+
+            ' A file in a folder that does not exist records nothing, where otherwise the first
+            ' block comes after about 5 s.
+            s.FileNames.Enqueue(m_Folder.File("missing/none.dat"))
+            DtmSession.Click(trend.CAuxRecordingPanel1.btn_Record)
+            Dim l_Clock As Stopwatch = Stopwatch.StartNew()
+            s.WaitUntil(Function() l_Clock.ElapsedMilliseconds > 8000)
+            DtmSession.Click(trend.CAuxRecordingPanel1.btn_Record)
+            Assert.Equal("0", trend.tbx_NoOfBlocks.Text)
+            Assert.False(trend.btn_SaveFile.Enabled)
         End Using
     End Sub
 
