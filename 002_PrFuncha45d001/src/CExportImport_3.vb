@@ -797,12 +797,15 @@ Public Class CExportImport_3
     Private Sub cbSelectAll_CheckedChanged(ByVal sender As System.Object, _
                                            ByVal e As System.EventArgs) _
                              Handles cbSelectAll.CheckedChanged
-        ' Service and calibration data follow Select all only while they are enabled, so Select
-        ' all never selects them without the password level.
+        ' The spectrum, service and calibration data follow Select all only while they are
+        ' enabled, so Select all never selects a spectrum the file lacks, nor data above the
+        ' password level.
         With cbSelectAll
             cbConfigData.Checked = .Checked
             cbConversionData.Checked = .Checked
-            cbEmptySpectrum.Checked = .Checked
+            If cbEmptySpectrum.Enabled Then
+                cbEmptySpectrum.Checked = .Checked
+            End If
             If cbServiceData.Enabled Then
                 cbServiceData.Checked = .Checked
             End If

@@ -162,6 +162,17 @@ Public Class BlockJobsTests
             Assert.Equal(level, s.Stored("L_1"))
             Assert.Equal("21.5", s.Stored("Tank height"))
             Assert.Equal("", s.Stored("Empty spectrum data"))
+
+            ' Select all on a file without a spectrum leaves the stored spectrum as it is.
+            file = folder.File("plain.dat")
+            Export(s, file, "", False)
+            s.Frame.Dtm.Store("Empty spectrum data").Value = "0102"
+            wizard = StartImport(s, file)
+            Assert.False(wizard.cbEmptySpectrum.Enabled)
+            wizard.cbSelectAll.Checked = True
+            DtmSession.Button(wizard, "Next").PerformClick()
+            DtmSession.Button(wizard, "Next").PerformClick()
+            Assert.Equal("0102", s.Stored("Empty spectrum data"))
         End Using
     End Sub
 
@@ -177,11 +188,11 @@ Public Class BlockJobsTests
         s.WaitUntil(Function() s.Stored("Access level") = CStr(a_Level))
     End Sub
 
-    ''' <summary>Exports through the export and import wizard, with the empty spectrum read from the device; the wizard ends at its first step.</summary>
-    Private Shared Sub Export(ByVal s As DtmSession, ByVal a_File As String, ByVal a_Comment As String)
+    ''' <summary>Exports through the export and import wizard, by default with the empty spectrum read from the device; the wizard ends at its first step.</summary>
+    Private Shared Sub Export(ByVal s As DtmSession, ByVal a_File As String, ByVal a_Comment As String, Optional ByVal a_EmptySpectrum As Boolean = True)
         Dim wizard As CExportImport_3 = CType(s.Open("Configuration export and import"), CExportImport_3)
         wizard.rbActionExport.Checked = True
-        wizard.cbxExportES.Checked = True
+        wizard.cbxExportES.Checked = a_EmptySpectrum
         s.FileNames.Enqueue(a_File)
         DtmSession.Button(wizard, "Next").PerformClick()
         s.WaitUntil(Function() wizard.pnl_Step2.Visible)
