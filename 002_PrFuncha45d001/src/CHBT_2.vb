@@ -425,10 +425,12 @@ Class CHBT_2
             m_Req_Item(0) = m_JobDef.Cmd112_ReqItem
             m_Res_Item(0) = m_JobDef.Cmd112_ResItem
 
-            If (a_HexExtraData.Length - 2 * a_Offset) < m_JobDef.TelDataLen Then
-                a_Offset = (a_HexExtraData.Length - m_JobDef.TelDataLen) \ 2
+            ' a_Offset counts bytes, two hex characters each. With less than one telegram left,
+            ' the offset moves back so the last telegram ends at the data end.
+            If (a_HexExtraData.Length - 2 * a_Offset) < m_JobDef.TelDataLen * 2 Then
+                a_Offset = (a_HexExtraData.Length - m_JobDef.TelDataLen * 2) \ 2
             End If
-            Data = a_HexExtraData.Substring(a_Offset, m_JobDef.TelDataLen * 2)
+            Data = a_HexExtraData.Substring(a_Offset * 2, m_JobDef.TelDataLen * 2)
             '
             With m_RC
                 m_Req_Val(0) = .ToHex(m_JobDef.PortNo) & .ToHex(CByte(a_fct)) & .ToHex(m_JobDef.TelDataLen) & .ToHex(.IntToUInt16(a_Offset), 1) & .ToHex(.IntToUInt16(a_Offset), 1) & Data
@@ -513,9 +515,10 @@ Class CHBT_2
             End If
 
         Catch ex As Exception
-            ' An exception also returns False, which ReadAsyncEvent handles the same way as a
-            ' finished transfer.
-            Return False
+            ' An exception ends the job as a transfer error. True is returned so ReadAsyncEvent
+            ' does not start the close sequence that reports Success.
+            Me.CancelJob(eJobFinishedReason.TranfserError)
+            Return True
         End Try
         '
         Return True
@@ -560,11 +563,12 @@ Class CHBT_2
                     Case eStates.ClosePort
                         .CancelJob(eJobFinishedReason.TranfserError)
                     ' An error during transfer leads into the normal close sequence, not a cancel.
-                    ' That sequence later reports Success.
+                    ' That sequence then reports the transfer error.
                     Case eStates.Transfer
                         .m_JobCtrl.State = eStates.ClosePort
+                        .m_JobCtrl.FinishReason = eJobFinishedReason.TranfserError
                         If m_JobDef.PortNo = 129 Then
-                            .SendCommand_112_Write(eFct.ReadyToClose, 0, "")
+                            .SendCommand_112_Write(eFct.ReadyToClose, .m_JobCtrl.DataString.Length \ 2, .m_JobCtrl.DataString)
                         Else
                             .SendCommand_112_Read(eFct.ReadyToClose, 0)
                         End If
@@ -613,9 +617,9 @@ Class CHBT_2
                     .m_JobCtrl.State = eStates.OpenPort
                     .SendCommand_111(m_JobDef.PortNo, eFct.OpenPort, m_JobDef.SegLen, 0)
                 Case eStates.ClosePort
+                    ' The finish reason was set when the close sequence began.
                     .SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
                     .m_JobCtrl.State = eStates.RaiseJobFinishEvent
-                    .m_JobCtrl.FinishReason = eJobFinishedReason.Success
                 Case eStates.Transfer
                     If .m_JobCtrl.CancelJob Then
                         .CancelJob(eJobFinishedReason.UserRequest)
@@ -630,6 +634,7 @@ Class CHBT_2
                             Case 129
                                 .SendCommand_112_Write(eFct.ReadyToClose, .m_JobCtrl.DataString.Length \ 2, .m_JobCtrl.DataString)
                                 .m_JobCtrl.State = eStates.ClosePort
+                                .m_JobCtrl.FinishReason = eJobFinishedReason.Success
                             Case Else
                                 .SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0)
                                 .m_JobCtrl.State = eStates.RaiseJobFinishEvent
@@ -733,11 +738,12 @@ Class CHBT_2
         End Get
     End Property
     ''' <summary>
-    ''' JobFinished is raised immediately, and State is left unchanged.
+    ''' JobFinished is raised immediately, and State returns to NoAction.
     ''' </summary>
     Public Sub CancelJob(ByVal a_reason As eJobFinishedReason)
         m_JobCtrl.TaskFailed = True
         m_JobCtrl.FinishReason = a_reason
+        m_JobCtrl.State = eStates.NoAction
         If Not (m_Comm Is Nothing) Then
             m_Comm.abortAllAsync()
         End If

@@ -806,9 +806,10 @@ Friend Class CHartBlockTransfer
                     CancelJob(eJobFinishedReason.TranfserError)
 
                 ' An error during the transfer does not cancel the job. It starts the normal close
-                ' sequence, so the port is still released.
+                ' sequence, so the port is still released, and the job ends as a transfer error.
                 Case eStates.Transfer
                     m_JobCtrl.State = eStates.ClosePort
+                    m_JobCtrl.FinishReason = eJobFinishedReason.TranfserError
                     If m_JobDef.PortNo = 129 Then
                         SendCommand_112_Write(eFct.ReadyToClose, CInt(m_JobCtrl.DataString.Length \ 2), m_JobCtrl.DataString)
                     Else
@@ -848,10 +849,9 @@ Friend Class CHartBlockTransfer
 
             Case eStates.ClosePort
                 ' Close sequence: after ReadyToClose is confirmed, cmd 111 PortClosed is sent, and
-                ' its response raises JobFinished.
+                ' its response raises JobFinished with the reason set when the sequence began.
                 SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
                 m_JobCtrl.State = eStates.RaiseJobFinishEvent
-                m_JobCtrl.FinishReason = eJobFinishedReason.Success
 
             Case eStates.Transfer
                 If m_JobCtrl.CancelJobFlag Then
@@ -864,6 +864,7 @@ Friend Class CHartBlockTransfer
                                 ' request repeats the last full telegram.
                                 SendCommand_112_Write(eFct.ReadyToClose, CInt(m_JobCtrl.DataString.Length \ 2), m_JobCtrl.DataString)
                                 m_JobCtrl.State = eStates.ClosePort
+                                m_JobCtrl.FinishReason = eJobFinishedReason.Success
                             Case Else
                                 SendCommand_111(m_JobDef.PortNo, eFct.PortClosed, m_JobDef.SegLen, 0S)
                                 m_JobCtrl.State = eStates.RaiseJobFinishEvent
