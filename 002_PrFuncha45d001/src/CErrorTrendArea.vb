@@ -147,9 +147,6 @@ Partial Public Class CErrorTrendArea
     End Sub
     Public Sub clear() Implements IErrorTrend.clear
         Dim l_ChartSeries As C1.Win.C1Chart.ChartDataSeriesCollection = C1Chart1.ChartGroups.Group0.ChartData.SeriesList
-        ' ChartChanged is detached while the chart is rebuilt; DrawErrorTrends attaches it again
-        ' only at its end.
-        RemoveHandler C1Chart1.ChartChanged, AddressOf C1Chart1_ChartChanged
         C1Chart1.ChartArea.AxisY.ValueLabels.Clear()
         m_ValueLabelsBlocks.Clear()
         m_ValueLabelsTime.Clear()
@@ -319,6 +316,8 @@ Partial Public Class CErrorTrendArea
     Public Sub DrawErrorTrends(ByVal a_ErrorTrendCollection As IErrorTrend.st_ErrorTrendCollection) Implements IErrorTrend.DrawErrorTrends
         m_DrawErrorTrendsCalled = True
         debugDrawTrendsCalled += 1
+        ' ChartChanged is detached while the chart is rebuilt and attached again only at the end.
+        RemoveHandler C1Chart1.ChartChanged, AddressOf C1Chart1_ChartChanged
         Me.clear()
 
         Dim l_Names(a_ErrorTrendCollection.ErrorTrends.Length - 1) As String
