@@ -1138,7 +1138,8 @@ Public Class CSpectrumDisplay
         l_SpcData.MreInd(5) = Integer.Parse(a_Num.usPeak_6_Index.ToString())
 
         l_SpcData.GainCorrected = True 'gain corrected ?
-        l_SpcData.vcoScaleFact = 0 'VCO scale factor
+        ' The record's line scale is in mm per spectrum line; the metre based x-axis needs metres.
+        l_SpcData.vcoScaleFact = a_Num.fSpectraLinesScale / 1000 'VCO scale factor
         l_SpcData.offset = a_Cfg.CorrectionOffset 'correction offset
         l_SpcData.antElong = a_Cfg.AntennaExtension 'antenna elongation
         l_SpcData.flangeDist = a_Cfg.DistancePiece 'flange distance
