@@ -580,13 +580,13 @@ Partial Friend Class CMethodCurrentOutputSetup_2
     Private WithEvents m_Comm As ICommunication
 
     ''' <summary>
-    ''' Progress callback for readCompleteDeviceAsync. Once progress exceeds 50, all outstanding
-    ''' async transfers are aborted.
+    ''' Progress callback for readCompleteDeviceAsync. Once the read is complete (100), all
+    ''' outstanding async transfers are aborted.
     ''' </summary>
     Public Sub FullDeviceUpload(ByVal a_nProgressPercent As Integer, ByVal a_strErrorMsg As String)
 		Me.UploadProgressBar.Value = a_nProgressPercent
 
-		If a_nProgressPercent > 50 Then
+		If a_nProgressPercent >= 100 Then
 			m_Comm.abortAllAsync()
 		End If
 
