@@ -1281,7 +1281,7 @@ Partial Friend Class CMethodConversionSetup
                             ' go straight to the table. Mass and volume codes preset tank shape 1.
                             Select Case m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value
 
-                                Case "19", "130"  ' cubic feet per hour, cubic feet per minute
+                                Case "19", "130"  ' cubic metres per hour, cubic feet per hour
                                     a_NewState = STATE_FLOW_FUNCTION
                                     Me.State = a_NewState
                                     m_ConversionType = eConversionType.FlowType
@@ -1567,7 +1567,7 @@ Partial Friend Class CMethodConversionSetup
                     ' 0.679 * 0.5^1.521, about 0.2366, then about 852 after the factor 3600.
                     FlowValue = K * (ActualLevel ^ M)
                     FlowValue *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         FlowValue *= 35.31466672
                     End If
@@ -1626,7 +1626,7 @@ Partial Friend Class CMethodConversionSetup
                     ' / 4) = 1.
                     FlowValue = K * (8 / 15) * Math.Tan(Angle * Math.PI / 360) * 4.4294469180700204 * (ActualLevel + beta) ^ 2.5
                     FlowValue *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         FlowValue *= 35.31466672
                     End If
@@ -1756,7 +1756,7 @@ Partial Friend Class CMethodConversionSetup
                     ' 3.16E-5.
                     FlowValue = K * (2 / 3) * 4.4294469180700204 * (ThroatWidth + AlphaV) * (ActualLevel + 0.001) ^ 1.5
                     FlowValue *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         FlowValue *= 35.31466672
                     End If
@@ -1876,7 +1876,7 @@ Partial Friend Class CMethodConversionSetup
                     End If
 
                     Kd *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         Kd *= 35.31466672
                     End If
@@ -2033,7 +2033,7 @@ Partial Friend Class CMethodConversionSetup
                     End If
 
                     Kd *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         Kd *= 35.31466672
                     End If
@@ -2180,7 +2180,7 @@ Partial Friend Class CMethodConversionSetup
                     End If
 
                     Kd *= 3600 ' cubic meter per hour
-                    ' cubic feet per minute
+                    ' cubic feet per hour
                     If m_ActualStateInfo(STATE_UNIT_SELECTION).Prm(1).Value = "130" Then
                         Kd *= 35.31466672
                     End If
@@ -2541,7 +2541,7 @@ Partial Friend Class CMethodConversionSetup
 
             Case "19"
                 ConvertInHmiUnit = "15"
-            Case "130" 'CUBIC_FEET_PER_MINUTE
+            Case "130" 'CUBIC_FEET_PER_HOUR
                 ConvertInHmiUnit = "16"
 
         End Select
